@@ -1,0 +1,355 @@
+Imports System.Xml
+Imports System.Web.UI
+Partial Public Class UL_CashClosure_Add
+    Inherits System.Web.UI.Page
+
+    Private Function FnGetIt()
+        Try
+            Dim StrVal As String = Request.Form("txtGetIt").ToUpper
+            Dim ClsVar As Collection = New Collection
+            ClsVar = objUIFunctions.FnGetItCommon(StrVal, FnRetPageHdnVal(HdnPageQryStrVal.Value, 2), Session("evUsrId"), Session("evJobRole"))
+            If IsNothing(ClsVar) Then
+                SetFocus("txtGetIt")
+            Else
+                Session("BtnTriggered") = "btnGetIt"
+                If ClsVar("HasValues") = -1 Then
+                    Dim OriginalQryStr As String = HdnPageQryStrVal.Value
+                    HdnPageQryStrVal.Value = ClsVar("MnuId") + "|"
+                    HdnPageQryStrVal.Value += ClsVar("ScreenId") + "|"
+                    HdnPageQryStrVal.Value += ClsVar("MenuPath") + "|"
+                    HdnPageQryStrVal.Value += ClsVar("AccessRights")
+                    Session.Item(ClsVar("ScreenId") & "CALLED") = ClsVar("ScrAcronym") + StrSeperator
+                    Session.Item(ClsVar("ScreenId") & "CALLED") += ClsVar("ScrType") + StrSeperator
+                    Session.Item(ClsVar("ScreenId") & "CALLED") += ClsVar("Mode") + StrSeperator
+                    Session.Item(ClsVar("ScreenId") & "CALLED") += ClsVar("KeyFields")
+                    Session.Item(ClsVar("ScreenId") & "PrntTlBarAXN") = ClsVar("Mode")
+                    If ClsVar("SplitLength") > 1 Then
+                        Select Case UCase(ClsVar("ScrType"))
+                            Case "EV"
+                                Session("evScrType") = "EV"
+                                RegisterStartupScript("OpenNewWindow", ClsVar("PageType"))
+                            Case "N"
+                                RegisterStartupScript("OpenNewWindow", ClsVar("PageType"))
+                            Case Else
+                                Response.Redirect(ClsVar("PageType"), False)
+                        End Select
+                    Else
+                        Response.Redirect(ClsVar("PageType"), False)
+                    End If
+                    HdnPageQryStrVal.Value = OriginalQryStr
+                End If
+            End If
+        Catch ex As Exception
+            Throw
+        End Try
+    End Function
+
+    Public Function FnChangeColValues(ByVal ItemName As String, ByVal ItemValue As String, Optional ByVal Append As Boolean = False)
+        Try
+            Dim strColValueTmp As Object
+            Dim UB As Integer
+            Dim I As Integer
+            UB = UBound(ColnEntVar)
+            For I = 0 To UB
+                If ColnEntVar(I)("NAME") = ItemName Then
+                    strColValueTmp = ColnEntVar(I)("INNERTEXT")
+                    ColnEntVar(I).Remove("INNERTEXT")
+                    If Append = True Then
+                        ColnEntVar(I).Add(strColValueTmp + ItemValue, "INNERTEXT")
+                    Else
+                        ColnEntVar(I).Add(ItemValue, "INNERTEXT")
+                    End If
+
+                End If
+            Next
+        Catch ex As Exception
+            Throw
+        End Try
+    End Function
+
+    Public Function FnRtnColValue(ByVal ItemName As String) As String
+        Try
+            Dim Value As String
+            Dim UB As Integer
+            Dim I As Integer
+            Value = ""
+            If Not ColnEntVar Is Nothing Then
+                UB = UBound(ColnEntVar)
+                For I = 0 To UB
+                    If ColnEntVar(I)("NAME") = ItemName Then
+                        Value = ColnEntVar(I)("INNERTEXT")
+                        Exit For
+                    End If
+                Next
+            End If
+            Return Value
+        Catch ex As Exception
+            Throw
+        End Try
+    End Function
+
+    Private Function FnIsMsgTypeExist(ByVal StrXML As String, ByVal MsgType As String) As Boolean
+        Try
+            Dim XDoc As XmlDocument
+            Dim XReadMsg As XmlNode
+            Dim MsgTypeCount As Integer
+            XDoc = New XmlDocument
+            XDoc.LoadXml(StrXML)
+            XReadMsg = XDoc.SelectSingleNode("ERRMSG")
+            MsgTypeCount = XReadMsg.SelectNodes(MsgType).Count
+            If MsgTypeCount > 0 Then
+                Return True
+            End If
+        Catch ex As Exception
+            Throw
+        End Try
+    End Function
+
+    Private Function FnMsgBoxSettings(ByVal XDoc As XmlDocument, ByRef StrBtnType As String, ByRef StrDefFocus As String, ByRef StrDefEvent As String)
+        Try
+            Dim XReadMsgBoxSet As XmlElement
+            XReadMsgBoxSet = XDoc.SelectSingleNode("ERRMSG").Item("MSGBOXSET")
+            StrBtnType = XReadMsgBoxSet.Item("BTNTYPE").InnerText
+            StrDefFocus = XReadMsgBoxSet.Item("DEFFOCUS").InnerText
+            StrDefEvent = XReadMsgBoxSet.Item("DEFEVENT").InnerText
+            XReadMsgBoxSet = Nothing
+        Catch ex As Exception
+            Throw
+        End Try
+    End Function
+
+    Private Function FnShowMsgPage(ByVal Action As String, Optional ByVal AfterTbAction As Boolean = False)
+        Try
+            Dim StrVal As String
+            Dim XReadMsg As XmlNode
+            Dim StrScrType As String
+            Dim XDoc As XmlDocument
+            Dim btnType, defFocus, defEvent As String
+            XDoc = New XmlDocument
+            XDoc.LoadXml(StrRtnErrMsg)
+            XReadMsg = XDoc.SelectSingleNode("ERRMSG")
+            If XReadMsg.SelectNodes("MSGBOXSET").Count > 0 Then
+                FnMsgBoxSettings(XDoc, defFocus, defEvent, btnType)
+            Else
+                Select Case Action
+                    Case "F", "V", "D"
+                    Case "N", "M", "R", "H", "G", "U", "E", "PB", "Z"
+                        defFocus = "ok"
+                        defEvent = "ok"
+                        btnType = "ok"
+                    Case "C", "A"
+                        If FnIsMsgTypeExist(UCase(StrRtnErrMsg), UCase("BRExceptions")) Then
+                            StrRtnErrMsg = FnSetTagValue(StrRtnErrMsg, "MSGVALUE", " Do You Want to Continue? ")
+                            defFocus = "yesno"
+                            defEvent = "yes"
+                            btnType = "no"
+                        Else
+                            defFocus = "ok"
+                            defEvent = "ok"
+                            btnType = "ok"
+                        End If
+                End Select
+            End If
+            If Action = "E" And FnGetTagValue(StrRtnErrMsg, "MSGVALUE") = "" Then
+                FnRetriveFromDs()
+            Else
+                StrVal = "<SCRIPT language='javascript'>FnDispMsg('" & StrRtnErrMsg & "','','','" & defFocus & "', 'Alert',true,'" & defEvent & "','" & btnType & "');"
+                If AfterTbAction = True And FnIsMsgTypeExist(UCase(StrRtnErrMsg), UCase("Process")) Then
+                    If ViewState("ScrType") <> Nothing Then
+                        StrScrType = ViewState("ScrType")
+                    Else
+                        If blnHasChildPage Then
+                            StrScrType = "Y"
+                        Else
+                            StrScrType = "N"
+                        End If
+                    End If
+                    HdnScrType.Value = Trim(StrScrType)
+                    StrVal = StrVal & "FnAfterTBaction('" & Trim(StrScrType) & "');"
+                Else
+                    If FnIsMsgTypeExist(UCase(StrRtnErrMsg), UCase("Validations")) Then
+                        ToolTxt.Value = ViewState("PreTBAction")
+                        If ViewState("ScrType") <> Nothing Then
+                            StrScrType = ViewState("ScrType")
+                        Else
+                            If blnHasChildPage Then
+                                StrScrType = "Y"
+                            Else
+                                StrScrType = "N"
+                            End If
+                        End If
+                        HdnScrType.Value = Trim(StrScrType)
+                        StrVal = StrVal & "objTB.Build('" & Trim(StrScrType) & "');objTB.fnChangeTBBtn('" & Trim(StrScrType) & "');"
+                    End If
+                End If
+                StrVal = StrVal & "</SCRIPT>"
+                RegisterStartupScript("ErrorMsg", StrVal)
+                ViewState("StrRtnErrMsg") = StrRtnErrMsg
+            End If
+        Catch ex As Exception
+            Throw
+        End Try
+    End Function
+
+    Private Function FnSetTagValue(ByVal XMLStr As String, ByVal TagName As String, ByVal value As String) As String
+        Try
+            Dim XRead As XmlDocument
+            XRead = New XmlDocument
+            XRead.LoadXml(XMLStr)
+            Dim XRNode As XmlElement
+            XRNode = XRead.GetElementsByTagName(TagName).Item(0)
+            XRNode.InnerXml = FnGetTagValue(XMLStr, "MSGVALUE") & value
+            Return XRead.InnerXml
+        Catch ex As Exception
+            Throw
+        End Try
+    End Function
+
+    Private Function FnGetTagValue(ByVal Str As String, ByVal TagName As String) As String
+        Try
+            Dim X As XmlDocument
+            Dim L As XmlNodeList
+            X = New XmlDocument
+            X.LoadXml(Str)
+            L = X.GetElementsByTagName(TagName)
+            If L.Count > 0 Then
+                Return L(0).InnerXml
+            Else
+                Return ""
+            End If
+        Catch ex As Exception
+            Throw
+        End Try
+    End Function
+
+    Private Function FnRetPageHdnVal(ByVal Value As String, ByVal ForMenuOrScreenOrPathOrRights As Integer) As String
+        Try
+            Dim Vals(4) As String
+            Vals = Split(Value, "|")
+            If Vals.Length >= ForMenuOrScreenOrPathOrRights Then
+                Return Vals(ForMenuOrScreenOrPathOrRights - 1)
+            Else
+                Return ""
+            End If
+        Catch ex As Exception
+            Throw
+        End Try
+    End Function
+
+    Private Function FnGetUnAuthorizedId(ByVal ScrId As String, ByVal KeyFields As String)
+        Try
+            Dim StrAryVal(2) As String
+            Dim UserId As String
+            UserId = Session("UNQID")
+            StrAryVal = objUIFunctions.FnGetUnAuthorizedId(UserId, ScrId, KeyFields)
+            Return StrAryVal
+        Catch ex As Exception
+            Throw
+        End Try
+    End Function
+
+    Private Function FnInitScrSessions()
+        Try
+            Dim HdnVal As String
+            HdnVal = HdnPageQryStrVal.Value
+            If Request.QueryString("MID") <> "" Then
+                HdnPageQryStrVal.Value = Request.QueryString("MID") & "|"
+            Else
+                HdnPageQryStrVal.Value = FnRetPageHdnVal(HdnVal, 1) & "|"
+            End If
+            If Request.QueryString("SCR") <> "" Then
+                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & Request.QueryString("SCR") & "|"
+            Else
+                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & FnRetPageHdnVal(HdnVal, 2) & "|"
+            End If
+            If Request.QueryString("MPT") <> "" Then
+                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & Request.QueryString("MPT") & "|"
+            Else
+                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & FnRetPageHdnVal(HdnVal, 3) & "|"
+            End If
+            If Request.QueryString("ACR") <> "" Then
+                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & Request.QueryString("ACR")
+            Else
+                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & FnRetPageHdnVal(HdnVal, 4)
+            End If
+            If FnRetPageHdnVal(HdnPageQryStrVal.Value, 4) <> "" Then
+                HdnStrTag.Value = FnRetPageHdnVal(HdnPageQryStrVal.Value, 4)
+            End If
+        Catch ex As Exception
+            Throw
+        End Try
+    End Function
+
+    Private Function FnRtnBlnValue(ByVal Ctrl As Object) As String
+        Try
+            If Ctrl.Checked = True Then
+                Return "Y"
+            Else
+                Return "N"
+            End If
+        Catch ex As Exception
+            Throw
+        End Try
+    End Function
+
+    Private Function FnSetBlnValue(ByRef Ctrl As Object, ByVal CtrlValue As String)
+        Try
+            If CtrlValue = "Y" Then
+                Ctrl.Checked = True
+            Else
+                Ctrl.Checked = False
+            End If
+        Catch ex As Exception
+            Throw
+        End Try
+    End Function
+
+    Public Function FnChkDBNull(ByVal strValue, ByVal StrType)
+        Try
+            Select Case UCase(Trim(CStr(StrType)))
+                Case UCase("String")
+                    If IsDBNull(strValue) Then strValue = ""
+                Case UCase("Int16"), UCase("Int32"), UCase("Int64"), UCase("Double")
+                    If IsDBNull(strValue) Then strValue = 0
+            End Select
+            strValue = Replace(strValue, vbNewLine, "")
+            strValue = Replace(strValue, vbCr, "")
+            strValue = Replace(strValue, vbLf, "")
+            Return Trim(CStr(strValue))
+        Catch ex As Exception
+            Throw
+        End Try
+    End Function
+
+    Private Function FnVerifyChildPage()
+        Try
+            If Request.QueryString("CHILD") Is Nothing Then
+                IsChildPage = False
+            Else
+                If Request.QueryString("CHILD") = "YES" Then
+                    IsChildPage = True
+                ElseIf Request.QueryString("CHILD") = "NO" Then
+                    IsChildPage = False
+                End If
+            End If
+            ViewState("IsChildPage") = IsChildPage
+        Catch ex As Exception
+            Throw
+        End Try
+    End Function
+
+    Private Function FnGetItAction()
+        Try
+            Dim strNow As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
+            If Not Session(strNow & "PrntTlBarAXN") Is Nothing Then
+                If Not Session(strNow & "CALLED") Is Nothing Then
+                    FnChangeColValues("evOprtnTag", Session(strNow & "PrntTlBarAXN"))
+                    ProcRetKeyFldValFrmSes(Session(strNow & "CALLED"))
+                End If
+            End If
+        Catch ex As Exception
+            Throw
+        End Try
+    End Function
+
+End Class
