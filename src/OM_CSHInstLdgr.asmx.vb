@@ -52,7 +52,7 @@ Public Class OM_CSHInstLdgr
 #Region " Web Service Declarations "
     Private ColnEntVar() As Collection
     Dim objTdll As New WELNONOFRW.FRW.TTDeveloper.StrManip
-    Dim ObjOM As New OM.OM_CSHInstLdgr
+    Dim ObjOM As New CASHIERS.OM.OM_CSHInstLdgr
     Dim objBnkSysGen As New WELNONOGEN.clsWELNONOGEN
     Dim dsFlds As New DataSet
     Dim objXMLMsg As New WELNONOFRW.FRW.TTXMLMessage.clsXMLMessage

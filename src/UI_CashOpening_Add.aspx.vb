@@ -25,7 +25,7 @@ Partial Public Class UL_CashOpening_Add
     Private dsFlds As DataSet
     Private ColnEntVar() As Collection
 
-    Protected WithEvents TTBCSHOpening As Global.TTBusnOptions
+    Protected WithEvents TTBCSHOpening As Global.WELNONO.TTBusnOptions
     Protected WithEvents LBLBrID As Global.System.Web.UI.WebControls.TextBox
     Protected WithEvents TXTAcctID As Global.TTtext.FRW.TTtext
     Protected WithEvents HDNPrdID As Global.System.Web.UI.HtmlControls.HtmlInputHidden

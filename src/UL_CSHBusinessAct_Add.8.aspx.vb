@@ -3,7 +3,6 @@ Imports System.Xml
 Imports System.Data
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
-Imports System.String
 Imports ObjectsMn
 
 Imports TransactionsCSH

@@ -166,7 +166,7 @@ Partial Public Class UL_CSHBusinessAct_Add_can
     End Function
 
 #Region "ASSIGN CAPTIONS"
-    Private Function FnAsgnCaptn(ByRef xmlDoc As Xml.XmlDocument, ByVal strCaptn As String, ByVal StrName As String, ByVal ResValue As String) As String
+    Private Function FnAsgnCaptn(ByRef xmlDoc As System.Xml.XmlDocument, ByVal strCaptn As String, ByVal StrName As String, ByVal ResValue As String) As String
         Dim bln_IsCaptionAssigned As Boolean
         Dim retCctionnodelist As XmlNodeList
         Dim RetCaptnnode As XmlNode

@@ -117,7 +117,7 @@ Partial Public Class UL_CashClosure_Add
 
     '/* List using OM component to operate on component's structure */
     Dim ColnEntVar() As Collection
-    Dim objOMan As New OM_CSHInstLdgr
+    Dim objOMan As New CASHIERS.OM.OM_CSHInstLdgr
     Dim ActionTag As String
     Dim objErr As New WELNONOFRW.FRW.TTErrorHandler.ErrorHandler
     Dim objTdll As New WELNONOFRW.FRW.TTDeveloper.StrManip
