@@ -11,10 +11,12 @@ create table jobrole (jobrole varchar(20) primary key, rolename varchar(60) not 
 create table users (usrid varchar(20) primary key, usrname varchar(60) not null,
   jobrole varchar(20) not null references jobrole, brid varchar(10) not null references branch);
 -- mnutype M: the link is opened as it is; S: a screen, opened with ?ACR=&MID=&SCR=&MPT=
-create table menu (mnuid varchar(20) primary key, scrid varchar(20) not null, mnuname varchar(60) not null,
+create table menu (mnuid varchar(20) not null, scrid varchar(20) not null, mnuname varchar(60) not null,
   link varchar(200) not null, mnutype char(1) not null, menupath varchar(200) not null, parentmnuid varchar(20),
-  acronym varchar(20), scrtype varchar(5) not null default 'S', getitmode varchar(2) not null default '');
-create table menurights (jobrole varchar(20) references jobrole, mnuid varchar(20) references menu,
+  acronym varchar(20), scrtype varchar(5) not null default 'S', getitmode varchar(2) not null default '',
+  primary key (mnuid, scrid));
+-- the two business-activity screens share menu HM4 (their operation types switch to HM4_ABB or HM5)
+create table menurights (jobrole varchar(20) references jobrole, mnuid varchar(20),
   accessrights varchar(30) not null, primary key (jobrole, mnuid));
 create table cashier (cshrid varchar(10) primary key, cshrname varchar(60) not null, brid varchar(10) not null references branch);
 create table currency (cyid varchar(5) primary key, cyname varchar(40) not null);
@@ -58,10 +60,10 @@ insert into menu values
   ('HM4', 'CSHBA', 'Cash Business Activity', '/UL_CSHBusinessAct_Add.aspx', 'S', 'Home>Cashier>Cash Business Activity', 'HM1', 'CSHBA', 'S', ''),
   ('HM4_ABB', 'CSHRCP', 'Cash Receipt', '/UL_CSHBusinessAct_Add.aspx', 'S', 'Home>Cashier>Cash Receipt', 'HM1', 'CSHRCP', 'S', ''),
   ('HM5', 'CSHPAY', 'Cash Payment', '/UL_CSHBusinessAct_Add.aspx', 'S', 'Home>Cashier>Cash Payment', 'HM1', 'CSHPAY', 'S', ''),
-  ('HM4C', 'CSHBAC', 'Cash Business Activity (2)', '/UL_CSHBusinessAct_Add_can.aspx', 'S', 'Home>Cashier>Cash Business Activity (2)', 'HM1', 'CSHBAC', 'S', '');
-insert into menurights select 'TELLER', mnuid, 'NMVDFCAREZLPGHU' from menu;
+  ('HM4', 'CSHBAC', 'Cash Business Activity (2)', '/UL_CSHBusinessAct_Add_can.aspx', 'S', 'Home>Cashier>Cash Business Activity (2)', 'HM1', 'CSHBAC', 'S', '');
+insert into menurights select distinct 'TELLER', mnuid, 'NMVDFCAREZLPGHU' from menu;
 insert into menurights values ('AUDITOR', 'HM0', 'V');
-insert into cashier values ('C01', 'Cashier One', 'BR01'), ('C02', 'Cashier Two', 'BR01');
+insert into cashier select 'C' || lpad(n::text, 2, '0'), 'Cashier ' || n, 'BR01' from generate_series(1, 20) n;
 insert into currency values ('INR', 'Indian Rupee'), ('USD', 'US Dollar');
 insert into denomination values ('INR', 500, 'N'), ('INR', 100, 'N'), ('INR', 10, 'N'), ('INR', 1, 'C'),
   ('USD', 100, 'N'), ('USD', 20, 'N'), ('USD', 1, 'N'), ('USD', 0.25, 'C');
