@@ -14,8 +14,9 @@ Public Class clsTTBusnsOptions
     Public Function Fn_SAM_sGetGridXML(ByVal StrKey As String, ByVal OprID As String, ByVal MnuId As String) As DataSet
         Throw New NotImplementedException
     End Function
+    ''' <summary>The GL heads of the operation, in order: column GLHeadName.</summary>
     Public Function Fn_SAM_sSelOprsOptions(ByVal StrKey As String, ByVal OprID As String) As DataSet
-        Throw New NotImplementedException
+        Return DAL_WELNONO.clsWELNONO.FnGetDataSet("select glheadname as ""GLHeadName"" from glhead where oprid = @p0 order by slno", OprID)
     End Function
     Public Function Fn_BuildClmStr(ByVal BusnColumns As Object) As String
         Throw New NotImplementedException
