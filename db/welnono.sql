@@ -18,7 +18,9 @@ create table menu (mnuid varchar(20) not null, scrid varchar(20) not null, mnuna
 -- the two business-activity screens share menu HM4 (their operation types switch to HM4_ABB or HM5)
 create table menurights (jobrole varchar(20) references jobrole, mnuid varchar(20),
   accessrights varchar(30) not null, primary key (jobrole, mnuid));
-create table cashier (cshrid varchar(10) primary key, cshrname varchar(60) not null, brid varchar(10) not null references branch);
+-- usrid: the teller who works this cashier's drawer on the business-activity screens
+create table cashier (cshrid varchar(10) primary key, cshrname varchar(60) not null, brid varchar(10) not null references branch,
+  usrid varchar(20) references users);
 create table currency (cyid varchar(5) primary key, cyname varchar(40) not null);
 -- dentype N note, C coin
 create table denomination (cyid varchar(5) references currency, denom numeric(12,2), dentype char(1) not null,
@@ -63,7 +65,8 @@ insert into menu values
   ('HM4', 'CSHBAC', 'Cash Business Activity (2)', '/UL_CSHBusinessAct_Add_can.aspx', 'S', 'Home>Cashier>Cash Business Activity (2)', 'HM1', 'CSHBAC', 'S', '');
 insert into menurights select distinct 'TELLER', mnuid, 'NMVDFCAREZLPGHU' from menu;
 insert into menurights values ('AUDITOR', 'HM0', 'V');
-insert into cashier select 'C' || lpad(n::text, 2, '0'), 'Cashier ' || n, 'BR01' from generate_series(1, 20) n;
+insert into cashier select 'C' || lpad(n::text, 2, '0'), 'Cashier ' || n, 'BR01', case n when 1 then 'MAKER1' when 2 then 'CHECKER1' end
+  from generate_series(1, 20) n;
 insert into currency values ('INR', 'Indian Rupee'), ('USD', 'US Dollar');
 insert into denomination values ('INR', 500, 'N'), ('INR', 100, 'N'), ('INR', 10, 'N'), ('INR', 1, 'C'),
   ('USD', 100, 'N'), ('USD', 20, 'N'), ('USD', 1, 'N'), ('USD', 0.25, 'C');

@@ -70,14 +70,37 @@ Namespace Global.WELNONOFRW.FRW.TTXMLMessage
 
             Dim dsNode As XmlNode = doc.DocumentElement.SelectSingleNode("DSFLDS")
             If dsFlds Is Nothing Then dsFlds = New DataSet
-            If dsFlds.Tables.Count = 0 AndAlso Not String.IsNullOrEmpty(StrSchema) Then
-                dsFlds.ReadXmlSchema(New StringReader(StrSchema))
-            End If
             dsFlds.Clear()
+            If Not String.IsNullOrEmpty(StrSchema) Then
+                ' The schema's tables and columns, with its types, are added to what the dataset has.
+                Dim dsSchema As New DataSet
+                dsSchema.ReadXmlSchema(New StringReader(StrSchema))
+                If dsFlds.Tables.Count = 0 Then dsFlds.DataSetName = dsSchema.DataSetName
+                For Each dtSchema As DataTable In dsSchema.Tables
+                    If Not dsFlds.Tables.Contains(dtSchema.TableName) Then dsFlds.Tables.Add(dtSchema.TableName)
+                    Dim dt As DataTable = dsFlds.Tables(dtSchema.TableName)
+                    For Each dc As DataColumn In dtSchema.Columns
+                        If Not dt.Columns.Contains(dc.ColumnName) Then
+                            dt.Columns.Add(dc.ColumnName, dc.DataType)
+                        ElseIf dt.Columns(dc.ColumnName).DataType IsNot dc.DataType Then
+                            dt.Columns(dc.ColumnName).DataType = dc.DataType
+                        End If
+                    Next
+                Next
+            End If
             If dsNode IsNot Nothing AndAlso dsNode.FirstChild IsNot Nothing Then
-                Dim mode As XmlReadMode = If(dsFlds.Tables.Count = 0, XmlReadMode.InferSchema, XmlReadMode.IgnoreSchema)
-                If mode = XmlReadMode.InferSchema Then dsFlds.DataSetName = dsNode.FirstChild.Name
-                dsFlds.ReadXml(New StringReader(dsNode.InnerXml), mode)
+                ' Tables and columns the message holds and the dataset lacks are added as text.
+                If dsFlds.Tables.Count = 0 Then dsFlds.DataSetName = dsNode.FirstChild.Name
+                For Each tbl As XmlNode In dsNode.FirstChild.ChildNodes
+                    If tbl.NodeType <> XmlNodeType.Element Then Continue For
+                    If Not dsFlds.Tables.Contains(tbl.Name) Then dsFlds.Tables.Add(tbl.Name)
+                    For Each col As XmlNode In tbl.ChildNodes
+                        If col.NodeType = XmlNodeType.Element AndAlso Not dsFlds.Tables(tbl.Name).Columns.Contains(col.Name) Then
+                            dsFlds.Tables(tbl.Name).Columns.Add(col.Name, GetType(String))
+                        End If
+                    Next
+                Next
+                dsFlds.ReadXml(New StringReader(dsNode.InnerXml), XmlReadMode.IgnoreSchema)
             End If
 
             Dim errNode As XmlNode = doc.DocumentElement.SelectSingleNode("ERRMSG")
