@@ -66,5 +66,5 @@ MONO_IOMAP=all LANG=C.UTF-8 nohup fastcgi-mono-server4 /applications=/:"$root/sr
   > "$run/mono.log" 2>&1 &
 echo $! > "$run/mono.pid"
 nginx -c "$run/nginx.conf"
-for _ in $(seq 60); do curl -s -o /dev/null "http://127.0.0.1:$PORT/UI_login.aspx" && break; sleep 1; done
+for _ in $(seq 60); do curl -sf -o /dev/null "http://127.0.0.1:$PORT/UI_login.aspx" && break; sleep 1; done
 echo "WELNONO is served at http://127.0.0.1:$PORT/UI_login.aspx"

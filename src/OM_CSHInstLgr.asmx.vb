@@ -120,19 +120,19 @@ Public Function FnBtnCloseForAJAX(ByVal evScrId As String, ByVal StrMnuId As Str
                 strDENGrdTbl = "DENCSHDenmDetl"
 
             ElseIf strevMnuId = "HM4_ABB" Then
-                ObjBusnsAct = New UL_CSHBusinessAct_Add
+                ObjBusnsAct = New CASHIERS.OM.UL_CSHBusinessAct_Add
                 strBOGrdTbl = "TTBCSHBusnsAct"
                 strDENGrdTbl = "DENCSHDenmDetl"
             ElseIf strevMnuId = "HM5" Then
-                ObjBusnsAct = New UL_CSHBusinessAct_Add
+                ObjBusnsAct = New CASHIERS.OM.UL_CSHBusinessAct_Add
                 strBOGrdTbl = "TTBCSHBusnsAct"
                 strDENGrdTbl = "DENCSHDenmDetl"
             ElseIf strevMnuId = "HM6" Then
-                ObjBusnsAct = New UL_CashOpening_Add
+                ObjBusnsAct = New CASHIERS.OM.UL_CashOpening_Add
                 strBOGrdTbl = "TTBCSHOpening"
                 strDENGrdTbl = "DENCSHDenmDetl"
             ElseIf strevMnuId = "HM7" Then
-                ObjBusnsAct = New UL_CashClosure_Add
+                ObjBusnsAct = New CASHIERS.OM.UL_CashClosure_Add
                 strBOGrdTbl = "TTBCSHClosure"
                 strDENGrdTbl = "DENCSHDenmDetl"
             End If
@@ -263,13 +263,13 @@ Public Function FnBtnCloseForAJAX(ByVal evScrId As String, ByVal StrMnuId As Str
             If strevMnuId = "HM4" Then
                 ObjBusnsAct = New UL_CSHBusinessAct_Add_can
             ElseIf strevMnuId = "HM4_ABB" Then
-                ObjBusnsAct = New UL_CSHBusinessAct_Add
+                ObjBusnsAct = New CASHIERS.OM.UL_CSHBusinessAct_Add
             ElseIf strevMnuId = "HM5" Then
-                ObjBusnsAct = New UL_CSHBusinessAct_Add
+                ObjBusnsAct = New CASHIERS.OM.UL_CSHBusinessAct_Add
             ElseIf strevMnuId = "HM6" Then
-                ObjBusnsAct = New UL_CashOpening_Add
+                ObjBusnsAct = New CASHIERS.OM.UL_CashOpening_Add
             ElseIf strevMnuId = "HM7" Then
-                ObjBusnsAct = New UL_CashClosure_Add
+                ObjBusnsAct = New CASHIERS.OM.UL_CashClosure_Add
             End If
 
             StrDetXmlSchema = ObjBusnsAct.FnInitDataset()
@@ -291,6 +291,7 @@ Public Function FnBtnCloseForAJAX(ByVal evScrId As String, ByVal StrMnuId As Str
             End If
 
             strXmlmsg = ObjOM.FnSetToDB(objXMLMsg.FuncSetXMLString(ColnEntVar, dsFlds, strerrmsg), AllowOverride)
+            objXMLMsg.FuncGetXMLString(strXmlmsg(1), ColnEntVar, dsFlds, strerrmsg, StrDetXmlSchema)
 
             If Not strXmlmsg(0) = "-1" Then
                 Dim StrXMLString As String
@@ -348,19 +349,19 @@ Public Function FnBtnCloseForAJAX(ByVal evScrId As String, ByVal StrMnuId As Str
                 strBOGrdTbl = "TTBCSHBusnsAct"
                 strDENGrdTbl = "DENCSHDenmDetl"
             ElseIf EvMnuId = "HM4_ABB" Then
-                ObjBusnsAct = New UL_CSHBusinessAct_Add
+                ObjBusnsAct = New CASHIERS.OM.UL_CSHBusinessAct_Add
                 strBOGrdTbl = "TTBCSHBusnsAct"
                 strDENGrdTbl = "DENCSHDenmDetl"
             ElseIf EvMnuId = "HM5" Then
-                ObjBusnsAct = New UL_CSHBusinessAct_Add
+                ObjBusnsAct = New CASHIERS.OM.UL_CSHBusinessAct_Add
                 strBOGrdTbl = "TTBCSHBusnsAct"
                 strDENGrdTbl = "DENCSHDenmDetl"
             ElseIf EvMnuId = "HM6" Then
-                ObjBusnsAct = New UL_CashOpening_Add
+                ObjBusnsAct = New CASHIERS.OM.UL_CashOpening_Add
                 strBOGrdTbl = "TTBCSHOpening"
                 strDENGrdTbl = "DENCSHDenmDetl"
             ElseIf EvMnuId = "HM7" Then
-                ObjBusnsAct = New UL_CashClosure_Add
+                ObjBusnsAct = New CASHIERS.OM.UL_CashClosure_Add
                 strBOGrdTbl = "TTBCSHClosure"
                 strDENGrdTbl = "DENCSHDenmDetl"
             End If
@@ -492,19 +493,19 @@ Public Function FnBtnCloseForAJAX(ByVal evScrId As String, ByVal StrMnuId As Str
                 strBOGrdTbl = "TTBCSHBusnsAct"
                 strDENGrdTbl = "DENCSHDenmDetl"
             ElseIf EvMnuId = "HM4_ABB" Then
-                ObjBusnsAct = New UL_CSHBusinessAct_Add
+                ObjBusnsAct = New CASHIERS.OM.UL_CSHBusinessAct_Add
                 strBOGrdTbl = "TTBCSHBusnsAct"
                 strDENGrdTbl = "DENCSHDenmDetl"
             ElseIf EvMnuId = "HM5" Then
-                ObjBusnsAct = New UL_CSHBusinessAct_Add
+                ObjBusnsAct = New CASHIERS.OM.UL_CSHBusinessAct_Add
                 strBOGrdTbl = "TTBCSHBusnsAct"
                 strDENGrdTbl = "DENCSHDenmDetl"
             ElseIf EvMnuId = "HM6" Then
-                ObjBusnsAct = New UL_CashOpening_Add
+                ObjBusnsAct = New CASHIERS.OM.UL_CashOpening_Add
                 strBOGrdTbl = "TTBCSHOpening"
                 strDENGrdTbl = "DENCSHDenmDetl"
             ElseIf EvMnuId = "HM7" Then
-                ObjBusnsAct = New UL_CashClosure_Add
+                ObjBusnsAct = New CASHIERS.OM.UL_CashClosure_Add
                 strBOGrdTbl = "TTBCSHClosure"
                 strDENGrdTbl = "DENCSHDenmDetl"
             End If
