@@ -368,8 +368,8 @@ Partial Public Class UL_CashOpening_Add
 				'Child page will trigger Ok button action
 				ProcBtnUp()
 				' This is read on the next non-postback load, where the parent's toolbar action is
-				' replayed.
-				Session("BtnTriggered") = "BtnParent"
+				' replayed; only a child page replays it.
+				If IsChildPage = True Then Session("BtnTriggered") = "BtnParent"
 			End If
 		Catch ex As Exception
 			FRW.TTErrorHandler.ExceptionManager.Publish(ex)

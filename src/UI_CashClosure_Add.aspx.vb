@@ -373,8 +373,8 @@ Partial Public Class UL_CashClosure_Add
             Else
                 ProcBtnUp()
                 ' This is set after going up so that the next first load, at the BtnTriggered
-                ' check, restores the parent's toolbar action and dataset.
-                Session("BtnTriggered") = "BtnParent"
+                ' check, restores the parent's toolbar action and dataset; only a child page replays it.
+                If IsChildPage = True Then Session("BtnTriggered") = "BtnParent"
             End If
         Catch ex As Exception
             ExceptionManager.Publish(ex)

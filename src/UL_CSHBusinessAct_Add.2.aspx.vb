@@ -335,8 +335,8 @@ Partial Public Class UL_CSHBusinessAct_Add
             Else
                 ProcBtnUp()
                 ' Page_Load reads this flag on the next first load to replay the parent's
-                ' toolbar action.
-                Session("BtnTriggered") = "BtnParent"
+                ' toolbar action; only a child page replays it.
+                If IsChildPage = True Then Session("BtnTriggered") = "BtnParent"
             End If
         Catch ex As Exception
             FRW.TTErrorHandler.ExceptionManager.Publish(ex)

@@ -314,8 +314,8 @@ Partial Public Class UL_CSHBusinessAct_Add_can
             Else
                 ProcBtnUp()
                 ' Page_Load reads this on the next first load and restores the parent's toolbar
-                ' action and dataset.
-                Session("BtnTriggered") = "BtnParent"
+                ' action and dataset; only a child page replays it.
+                If IsChildPage = True Then Session("BtnTriggered") = "BtnParent"
             End If
         Catch ex As Exception
             TTErrorHandler.ExceptionManager.Publish(ex)

@@ -427,6 +427,8 @@ Namespace CASHIERS.OM
             ColnEntVar = Nothing
             dsFlds = Nothing
             objXmlMsg.FuncGetXMLString(StrXML, ColnEntVar, dsFlds, StrErrMsg, ScrXmlSchema)
+            ' A blank transaction id comes as 0 from the numeric text box.
+            If Val(FnFld("CSH_tInstLdgrHdr", "InsGrpID")) = 0 Then FnSet("CSH_tInstLdgrHdr", "InsGrpID", DBNull.Value)
         End Sub
 
         Private Function FnReply() As String()
