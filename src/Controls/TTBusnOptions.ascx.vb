@@ -1,6 +1,8 @@
 ''' <summary>
 ''' The business-options control: the amounts of a business operation, one input per GL head of
-''' the operation, kept as rows XML (CyID, TxnAmount, Option and one column per GL head).
+''' the operation, kept as rows XML (CyID, Option, TxnAmount and one column per GL head). The
+''' "Add" button of the page script (cashier.js, FnBOAdd) appends a row to the hidden input HdnXML
+''' of the .ascx, whose posted value is loaded before the page's Load.
 ''' </summary>
 Public Class TTBusnOptions
     Inherits System.Web.UI.UserControl
@@ -10,6 +12,9 @@ Public Class TTBusnOptions
         Yes = 1
         IsYes = 1
     End Enum
+
+    Protected HdnXML As HtmlInputHidden
+    Protected LitBO As Literal
 
     Private Function VS(ByVal key As String) As String
         Return If(CStr(ViewState(key)), "")
@@ -66,12 +71,13 @@ Public Class TTBusnOptions
         End Set
     End Property
 
+    ''' <summary>The rows: &lt;NewDataSet&gt;&lt;Table&gt;&lt;CyID/&gt;&lt;Option/&gt;&lt;TxnAmount/&gt;&lt;GLHead/&gt;…&lt;/Table&gt;…; "" = no rows.</summary>
     Public Property GetXML() As String
         Get
-            Return VS("GetXML")
+            Return If(HdnXML.Value, "")
         End Get
         Set(ByVal value As String)
-            ViewState("GetXML") = value
+            HdnXML.Value = value
         End Set
     End Property
     Public Property ShowPending() As String
@@ -130,30 +136,31 @@ Public Class TTBusnOptions
             ViewState("BusnHdnColumns") = value
         End Set
     End Property
+    ''' <summary>The number of rows in GetXML; the rows decide it, so a value set is not kept.</summary>
     Public Property GetHdrCnt() As Integer
         Get
-            Return CInt(If(ViewState("GetHdrCnt"), 0))
+            Return FnRowCount()
         End Get
         Set(ByVal value As Integer)
-            ViewState("GetHdrCnt") = value
         End Set
     End Property
+    ''' <summary>The number of rows in GetXML, as GetHdrCnt.</summary>
     Public Property GetGridRowsCnt() As Integer
         Get
-            Return CInt(If(ViewState("GetGridRowsCnt"), 0))
+            Return FnRowCount()
         End Get
         Set(ByVal value As Integer)
-            ViewState("GetGridRowsCnt") = value
         End Set
     End Property
+    ''' <summary>operation.isdenmreq of the Operation, worked out by FnCreateCtrls.</summary>
     Public ReadOnly Property IsDenomReq() As TTYesNo
         Get
-            Return If(VS("IsDenomReq") = "N", TTYesNo.No, TTYesNo.Yes)
+            Return If(VS("IsDenomReq") = "Y", TTYesNo.Yes, TTYesNo.No)
         End Get
     End Property
     Public WriteOnly Property HideGrid() As TTYesNo
         Set(ByVal value As TTYesNo)
-            ViewState("HideGrid") = value
+            ViewState("HideGrid") = CInt(value)
         End Set
     End Property
     Public Property Enabled() As Boolean
@@ -174,13 +181,73 @@ Public Class TTBusnOptions
         GetXML = ""
         GetTotalXML = ""
         GetDeletedRec = ""
-        GetHdrCnt = 0
-        GetGridRowsCnt = 0
     End Sub
 
+    ''' <summary>
+    ''' Looks up the GL heads of the Operation (one amount input each), its txnoption (the rows'
+    ''' Option) and its isdenmreq (IsDenomReq).
+    ''' </summary>
     Public Sub FnCreateCtrls()
+        Dim StrHeads As String = ""
+        Dim DsHeads As DataSet = New clsTTBusnsOptions().Fn_SAM_sSelOprsOptions("", VS("Operation"))
+        If DsHeads.Tables.Count > 0 Then
+            For Each DrHead As DataRow In DsHeads.Tables(0).Rows
+                StrHeads = StrHeads & If(StrHeads = "", "", ",") & CStr(DrHead("GLHeadName"))
+            Next
+        End If
+        ViewState("GLHeads") = StrHeads
+        ViewState("TxnOption") = ""
+        ViewState("IsDenomReq") = ""
+        Dim DsOpr As DataSet = DAL_WELNONO.clsWELNONO.FnGetDataSet("select txnoption, isdenmreq from operation where oprid = @p0", VS("Operation"))
+        If DsOpr.Tables.Count > 0 AndAlso DsOpr.Tables(0).Rows.Count > 0 Then
+            With DsOpr.Tables(0).Rows(0)
+                If Not IsDBNull(.Item("txnoption")) Then ViewState("TxnOption") = CStr(.Item("txnoption"))
+                If Not IsDBNull(.Item("isdenmreq")) Then ViewState("IsDenomReq") = CStr(.Item("isdenmreq")).Trim
+            End With
+        End If
     End Sub
 
+    ''' <summary>The rows table is drawn by the page script from GetXML; nothing to prepare here.</summary>
     Public Sub FnBuildGrdProp()
+    End Sub
+
+    Private Function FnRowCount() As Integer
+        If GetXML.Trim = "" Then Return 0
+        Dim XDoc As New System.Xml.XmlDocument
+        XDoc.LoadXml(GetXML)
+        Return XDoc.DocumentElement.SelectNodes("*").Count
+    End Function
+
+    ''' <summary>
+    ''' Writes the amount inputs (ids &lt;control&gt;_TXT&lt;GLHead&gt;), the Add button and the
+    ''' place of the rows table; the data-* attributes tell the script the row's CyID and Option.
+    ''' </summary>
+    Private Sub TTBusnOptions_PreRender(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.PreRender
+        Dim Id As String = HttpUtility.HtmlAttributeEncode(ClientID)
+        Dim StrDis As String = If(Enabled, "", " disabled='disabled'")
+        Dim BlnGrid As Boolean = Enabled AndAlso CBool(If(ViewState("EnableGrid"), True))
+        Dim sb As New StringBuilder
+        sb.Append("<div id='").Append(Id).Append("' class='ttbo' data-cy='").Append(HttpUtility.HtmlAttributeEncode(VS("Currency")))
+        sb.Append("' data-option='").Append(HttpUtility.HtmlAttributeEncode(VS("TxnOption")))
+        sb.Append("' data-heads='").Append(HttpUtility.HtmlAttributeEncode(VS("GLHeads")))
+        sb.Append("' data-denreq='").Append(If(IsDenomReq = TTYesNo.Yes, "Y", "N"))
+        sb.Append("' data-edit='").Append(If(BlnGrid, "Y", "N")).Append("'>")
+        sb.Append("<table id='").Append(Id).Append("_CtrlTable' class='THeading'").Append(If(VS("GLHeads") = "", " style='display:none'", "")).Append(">")
+        Dim IntRow As Integer = 0
+        For Each StrHead As String In VS("GLHeads").Split(","c)
+            If StrHead = "" Then Continue For
+            Dim H As String = HttpUtility.HtmlAttributeEncode(StrHead)
+            sb.Append("<tr id='").Append(Id).Append("_TR").Append(IntRow).Append("'><td class='TDNameAdd'><span id='").Append(Id).Append("_LBL").Append(H).Append("' class='mandatorylabel'>").Append(HttpUtility.HtmlEncode(StrHead.Replace("_", " "))).Append("</span></td>")
+            sb.Append("<td class='TDValueAdd'><input type='text' maxlength='15' id='").Append(Id).Append("_TXT").Append(H).Append("' data-head='").Append(H).Append("' class='textfocusout'")
+            sb.Append(" onfocus='fnOnFocusTTBsn(this,event);' onblur=""fnOnLostFocus(this,'F',event);"" onkeypress=""fnNumkeypress(this,2,1,1000000000000,'Y',event);"" oninput=""fnNumonly(this,'N',event);FnBOCalcRow('").Append(Id).Append("');""").Append(StrDis).Append(" /></td></tr>")
+            IntRow += 1
+        Next
+        sb.Append("<tr><td class='TDNameAdd'>Amount</td><td class='TDValueAdd'><input type='text' id='").Append(Id).Append("_TXTTxnAmount' class='textfocusout' readonly='readonly' tabindex='-1'").Append(StrDis).Append(" />")
+        sb.Append(" <input type='button' id='").Append(Id).Append("_BtnAdd' value='Add' class='bobtn' onclick=""FnBOAdd('").Append(Id).Append("');""").Append(StrDis).Append(" /> <span id='").Append(Id).Append("_Msg' class='bomsg'></span></td></tr>")
+        sb.Append("</table>")
+        sb.Append("<table id='").Append(Id).Append("_GrdTrans' class='bogrid'").Append(If(CInt(If(ViewState("HideGrid"), 0)) = TTYesNo.Yes, " style='display:none'", "")).Append("></table>")
+        sb.Append("<div class='bototal'>Total: <span id='").Append(Id).Append("_Total'>0</span></div>")
+        sb.Append("</div>")
+        LitBO.Text = sb.ToString
     End Sub
 End Class

@@ -83,7 +83,9 @@ Namespace Global.WELNONOFRW.FRW.TTXMLMessage
                         If Not dt.Columns.Contains(dc.ColumnName) Then
                             dt.Columns.Add(dc.ColumnName, dc.DataType)
                         ElseIf dt.Columns(dc.ColumnName).DataType IsNot dc.DataType Then
-                            dt.Columns(dc.ColumnName).DataType = dc.DataType
+                            Dim Ordinal As Integer = dt.Columns(dc.ColumnName).Ordinal
+                            dt.Columns.Remove(dc.ColumnName)
+                            dt.Columns.Add(dc.ColumnName, dc.DataType).SetOrdinal(Ordinal)
                         End If
                     Next
                 Next
