@@ -70,4 +70,12 @@ Public Class StartTests
         Assert.Equal(err, errBack)
         Assert.Equal(xml, msg.FuncSetXMLString(back, dsBack, errBack))
     End Sub
+
+    <Fact>
+    Public Sub ErrorPageShowsTheStoredMessage()
+        Dim site As SiteClient = Open("MAKER1", OpeningUrl)
+        site.PostBack(New Dictionary(Of String, String) From {{"TTBCSHOpening$HdnXML", "<NewDataSet><Table>"}}, "btnHidden")
+        Assert.Contains("/Includes/TTErrPage.aspx", site.LastUrl)
+        Assert.Matches("Error \d+: .+", site.LastHtml)
+    End Sub
 End Class
