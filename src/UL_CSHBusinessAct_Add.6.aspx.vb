@@ -93,7 +93,7 @@ Partial Public Class UL_CSHBusinessAct_Add
                     End If
                     For intCName = 0 To CType(dsGrdAdd.Tables(0).Rows.Count - 1, Integer)
                         If dscomp.Tables(0).Rows(intGrdCnt)("AcctID") = dsGrdAdd.Tables(0).Rows(intCName)("AcctID") And dscomp.Tables(0).Rows(intGrdCnt)("CyID") = dsGrdAdd.Tables(0).Rows(intCName)("Cy") Then
-                            dblAmount = CType(dscomp.Tables(0).Rows(intGrdCnt)("TxnAmount"), Double) + dblAmount
+                            dblAmount = CType(dscomp.Tables(0).Rows(intGrdCnt)("TxnAmount"), Double) + CType(dsGrdAdd.Tables(0).Rows(intCName)("Amount"), Double)
 
                             boolFind = True
                             Exit For
@@ -131,13 +131,9 @@ Partial Public Class UL_CSHBusinessAct_Add
                     End With
                     intrGrd = intrGrd + 1
                 Else
-                    ' A repeat of an account and currency adds no row. The running dblAmount is
-                    ' written only onto the most recently added row, and only when that row's
-                    ' AcctID matches.
-                    If dscomp.Tables(0).Rows(intGrdCnt).Item("AcctID") = dsGrdAdd.Tables(0).Rows(intrGrd - 1).Item("AcctID") Then
-                        dsGrdAdd.Tables(0).Rows(intrGrd - 1).Item("Amount") = dblAmount
-
-                    End If
+                    ' A repeat of an account and currency adds no row; its amount is added to the
+                    ' matching row, which intCName still points at after the Exit For.
+                    dsGrdAdd.Tables(0).Rows(intCName).Item("Amount") = dblAmount
 
                 End If
 
@@ -350,7 +346,7 @@ Partial Public Class UL_CSHBusinessAct_Add
                     End If
                     For intCName = 0 To CType(dsGrdAdd.Tables(0).Rows.Count - 1, Integer)
                         If dscomp.Tables(0).Rows(intGrdCnt)("AcctID") = dsGrdAdd.Tables(0).Rows(intCName)("AcctID") And dscomp.Tables(0).Rows(intGrdCnt)("CyID") = dsGrdAdd.Tables(0).Rows(intCName)("Cy") Then
-                            dblAmount = CType(dscomp.Tables(0).Rows(intGrdCnt)("TxnAmount"), Double) + dblAmount
+                            dblAmount = CType(dscomp.Tables(0).Rows(intGrdCnt)("TxnAmount"), Double) + CType(dsGrdAdd.Tables(0).Rows(intCName)("Amount"), Double)
 
                             boolFind = True
                             Exit For

@@ -75,9 +75,7 @@ Partial Public Class UL_CSHBusinessAct_Add_can
                         If funXmlDs.Tables(0).Rows(intCnt).Item("AcctID") = funDs.Tables(0).Rows(intCnt2).Item("AcctID") And _
                         funXmlDs.Tables(0).Rows(intCnt).Item("CyID") = funDs.Tables(0).Rows(intCnt2).Item("Cy") Then
 
-                            ' dblAmount is not reset for each incoming row; the value added here
-                            ' is whatever the earlier iterations left in it.
-                            dblAmount = CDbl(funXmlDs.Tables(0).Rows(intCnt).Item("TxnAmount")) + dblAmount
+                            dblAmount = CDbl(funXmlDs.Tables(0).Rows(intCnt).Item("TxnAmount")) + CDbl(funDs.Tables(0).Rows(intCnt2).Item("Amount"))
 
                             funFound = True
                             Exit For
@@ -125,11 +123,8 @@ Partial Public Class UL_CSHBusinessAct_Add_can
 
                     intCnt1 = intCnt1 + 1
                 Else
-                    ' A merged amount is written back only to the most recently added row, and
-                    ' only when its AcctID matches.
-                    If funXmlDs.Tables(0).Rows(intCnt).Item("AcctID") = funDs.Tables(0).Rows(intCnt1 - 1).Item("AcctID") Then
-                        funDs.Tables(0).Rows(intCnt1 - 1).Item("Amount") = dblAmount
-                    End If
+                    ' A merged amount goes to the matching row, which intCnt2 still points at.
+                    funDs.Tables(0).Rows(intCnt2).Item("Amount") = dblAmount
 
                 End If
             Next

@@ -185,6 +185,7 @@ Namespace CASHIERS.OM
 
         ''' <summary>Draft (D) or confirm (U): the record is inserted, or updated while it is a draft or unauthorised.</summary>
         Private Sub FnSave(ByVal Status As String)
+            FnDefaults(False)
             Dim Keys() As String = If(ScreenKind = "BA", New String() {"CVType", "OprID", "CshrID"}, New String() {"CshrID", "CyID"})
             For Each Key As String In Keys
                 FnMandatory("CSH_tInstLdgrHdr", Key)

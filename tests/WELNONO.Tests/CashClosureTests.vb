@@ -1,11 +1,6 @@
 ''' <summary>The cash-closure screen (menu HM7) through the served site.</summary>
 Public Class CashClosureTests
 
-    ''' <summary>An authorised opening of the cashier's currency, made through the opening screen.</summary>
-    Private Shared Sub OpenDrawer(ByVal CshrID As String, ByVal CyID As String)
-        Authorise("CHECKER1", OpeningUrl, Record("MAKER1", OpeningUrl, "C", CshrID, CyID), "A")
-    End Sub
-
     <Fact>
     Public Sub OpensWithDefaultsAndListsAfterLeavingAnotherScreenWithUp()
         Dim site As SiteClient = Open("MAKER1", OpeningUrl)
