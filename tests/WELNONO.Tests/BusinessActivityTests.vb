@@ -118,10 +118,12 @@ Public Class BusinessActivityTests
         Dim Fetched As XmlDocument = Service(site, Svc, "FnFetchFrmDB", New Dictionary(Of String, String) From {
             {"XMLString", Envelope(site, h, Ctl, "V", "HM7|CSHCLS")}, {"AllowOverride", "false"}, {"StrSendToAudit", "test"}})
         Assert.Contains("No record " & Id, Fetched.SelectSingleNode("R/TTMSG/ERRMSG").InnerText)
-        Fetched = Service(site, Svc, "FnFetchFrmDB", New Dictionary(Of String, String) From {
-            {"XMLString", Envelope(site, h, Ctl, "V", "HM6|CSHOPN")}, {"AllowOverride", "false"}, {"StrSendToAudit", "test"}})
-        Assert.Equal("-1", Fetched.SelectSingleNode("R/ErrStatus").InnerText)
-        Assert.Equal("C15", Cell(Fetched, "CSH_tInstLdgrHdr", "CshrID"))
+        For Each Path As String In {Svc, "/OM_CSHInstLgr.asmx"}
+            Fetched = Service(site, Path, "FnFetchFrmDB", New Dictionary(Of String, String) From {
+                {"XMLString", Envelope(site, h, Ctl, "V", "HM6|CSHOPN")}, {"AllowOverride", "false"}, {"StrSendToAudit", "test"}})
+            Assert.Equal("-1", Fetched.SelectSingleNode("R/ErrStatus").InnerText)
+            Assert.Equal("C15", Cell(Fetched, "CSH_tInstLdgrHdr", "CshrID"))
+        Next
     End Sub
 
     <Fact>
