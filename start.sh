@@ -11,9 +11,13 @@ PORT=${PORT:-8080}
 FCGI_PORT=${FCGI_PORT:-9000}
 
 stop_site() {
-  [ -f "$run/nginx.pid" ] && kill "$(cat "$run/nginx.pid")" 2>/dev/null || true
-  [ -f "$run/mono.pid" ] && kill "$(cat "$run/mono.pid")" 2>/dev/null || true
-  rm -f "$run/nginx.pid" "$run/mono.pid"
+  local pid
+  for f in "$run/nginx.pid" "$run/mono.pid"; do
+    [ -f "$f" ] || continue
+    pid=$(cat "$f"); rm -f "$f"
+    kill "$pid" 2>/dev/null || continue
+    for _ in $(seq 50); do kill -0 "$pid" 2>/dev/null || break; sleep 0.2; done
+  done
 }
 if [ "${1:-}" = "stop" ]; then stop_site; exit 0; fi
 
