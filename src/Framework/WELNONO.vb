@@ -146,7 +146,7 @@ Public Class OM_MainPage
     End Function
 
     Public Function FnGetTopMenuDetl(ByVal StrKey As String, ByVal MnuId As String, ByVal UsrId As String, ByVal JobRole As String) As DataSet
-        Return FnMenuRow("select p.* from menu p where p.parentmnuid is null and @p0 = @p0", MnuId, JobRole)
+        Return FnMenuRow("select p.* from menu p where p.parentmnuid is null", MnuId, JobRole)
     End Function
 
     Private Function FnMenuRow(ByVal StrMenuSql As String, ByVal MnuId As String, ByVal JobRole As String) As DataSet
