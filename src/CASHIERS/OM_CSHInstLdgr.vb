@@ -389,9 +389,8 @@ Namespace CASHIERS.OM
             FnSet("TBLCONTROL", "OprtnDetl", If(IsDBNull(dr("oprtndet")), "", dr("oprtndet")))
             FnSet("TBLCONTROL", "HdrCnt", FnXMLToDS(FnFld("TBLCONTROL", "BOXML")).Tables.Cast(Of DataTable).Sum(Function(t) t.Rows.Count))
             FnSet("TBLCONTROLDEF", "HDU_PK_ID", CStr(dr("insgrpid")))
-            FnDefaults()
+            FnDefaults(False)
             FnSet("CSH_tInstLdgrHdr", "BusnDt", Format(dr("busndt"), Global_asax.DateFormat))
-            FnSet("CSH_tInstLdgrHdr", "AcctID", If(IsDBNull(dr("acctid")), "", dr("acctid")))
             FnRecordStatus(dr)
             Return dr
         End Function
