@@ -115,7 +115,7 @@ Public Function FnBtnCloseForAJAX(ByVal evScrId As String, ByVal StrMnuId As Str
             Dim strBOGrdTbl As String
             Dim strDENGrdTbl As String
             If strevMnuId = "HM4" Then
-                ObjBusnsAct = New UL_CSHBusinessAct_Add_can
+                ObjBusnsAct = New CASHIERS.OM.UL_CSHBusinessAct_Add_can
                 strBOGrdTbl = "TTBCSHBusnsAct"
                 strDENGrdTbl = "DENCSHDenmDetl"
 
@@ -261,7 +261,7 @@ Public Function FnBtnCloseForAJAX(ByVal evScrId As String, ByVal StrMnuId As Str
 
             Dim ObjBusnsAct As Object
             If strevMnuId = "HM4" Then
-                ObjBusnsAct = New UL_CSHBusinessAct_Add_can
+                ObjBusnsAct = New CASHIERS.OM.UL_CSHBusinessAct_Add_can
             ElseIf strevMnuId = "HM4_ABB" Then
                 ObjBusnsAct = New CASHIERS.OM.UL_CSHBusinessAct_Add
             ElseIf strevMnuId = "HM5" Then
@@ -345,7 +345,7 @@ Public Function FnBtnCloseForAJAX(ByVal evScrId As String, ByVal StrMnuId As Str
             Dim strDENGrdTbl As String
 
             If EvMnuId = "HM4" Then
-                ObjBusnsAct = New UL_CSHBusinessAct_Add_can
+                ObjBusnsAct = New CASHIERS.OM.UL_CSHBusinessAct_Add_can
                 strBOGrdTbl = "TTBCSHBusnsAct"
                 strDENGrdTbl = "DENCSHDenmDetl"
             ElseIf EvMnuId = "HM4_ABB" Then
@@ -489,7 +489,7 @@ Public Function FnBtnCloseForAJAX(ByVal evScrId As String, ByVal StrMnuId As Str
             Dim strDENGrdTbl As String
 
             If EvMnuId = "HM4" Then
-                ObjBusnsAct = New UL_CSHBusinessAct_Add_can
+                ObjBusnsAct = New CASHIERS.OM.UL_CSHBusinessAct_Add_can
                 strBOGrdTbl = "TTBCSHBusnsAct"
                 strDENGrdTbl = "DENCSHDenmDetl"
             ElseIf EvMnuId = "HM4_ABB" Then

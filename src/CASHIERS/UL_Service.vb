@@ -9,6 +9,15 @@ Namespace CASHIERS.OM
         End Sub
     End Class
 
+    ''' <summary>The second business-activity screen as its web service drives it.</summary>
+    Public Class UL_CSHBusinessAct_Add_can
+        Inherits Global.WELNONO.UL_CSHBusinessAct_Add_can
+
+        ''' <summary>The service already holds the entity variables it was posted.</summary>
+        Public Sub procInitEntVar()
+        End Sub
+    End Class
+
     ''' <summary>
     ''' The dataset of the cash-opening and cash-closure screens (the pages' FnInitDataset) plus
     ''' the TBLCONTROL and header columns the web service writes.

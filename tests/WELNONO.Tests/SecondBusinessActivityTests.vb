@@ -51,7 +51,7 @@ Public Class SecondBusinessActivityTests
             {"XMLString", Envelope(site, h, Ctl, Tag)}, {"AllowOverride", "false"}, {"StrSendToAudit", "test"}}
         Dim Refused As XmlDocument = Service(site, Svc, "FnSetToDB", Form("C", New Dictionary(Of String, String) From {{"OprtnDet_GrdXml", Grid}, {"BOXML", ""}}))
         Assert.Contains("do not total its amount", Refused.SelectSingleNode("R/TTMSG/ERRMSG").InnerText)
-        Dim Saved As XmlDocument = Service(site, Svc, "FnSetToDB", Form("F", New Dictionary(Of String, String) From {{"OprtnDet_GrdXml", Grid}, {"BOXML", ""}}))
+        Dim Saved As XmlDocument = Service(New SiteClient, Svc, "FnSetToDB", Form("F", New Dictionary(Of String, String) From {{"OprtnDet_GrdXml", Grid}, {"BOXML", ""}}))
         Dim Id As Integer = SavedId("FnDispMsg('" & Saved.SelectSingleNode("R/TTMSG/ERRMSG").OuterXml & "',")
         Assert.Equal("D", Status(Id))
         h("InsGrpID") = CStr(Id)
