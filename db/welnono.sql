@@ -63,7 +63,7 @@ insert into menu values
   ('HM4_ABB', 'CSHRCP', 'Cash Receipt', '/UL_CSHBusinessAct_Add.aspx', 'S', 'Home>Cashier>Cash Receipt', 'HM1', 'CSHRCP', 'S', ''),
   ('HM5', 'CSHPAY', 'Cash Payment', '/UL_CSHBusinessAct_Add.aspx', 'S', 'Home>Cashier>Cash Payment', 'HM1', 'CSHPAY', 'S', ''),
   ('HM4', 'CSHBAC', 'Cash Business Activity (2)', '/UL_CSHBusinessAct_Add_can.aspx', 'S', 'Home>Cashier>Cash Business Activity (2)', 'HM1', 'CSHBAC', 'S', '');
-insert into menurights select distinct 'TELLER', mnuid, 'NMVDFCAREZLPGHU' from menu;
+insert into menurights select distinct 'TELLER', mnuid, 'NMVDFCARZLPGHU' from menu;
 insert into menurights values ('AUDITOR', 'HM0', 'V');
 insert into cashier select 'C' || lpad(n::text, 2, '0'), 'Cashier ' || n, 'BR01', case n when 1 then 'MAKER1' when 2 then 'CHECKER1' end
   from generate_series(1, 20) n;

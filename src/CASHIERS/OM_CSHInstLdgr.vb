@@ -58,7 +58,7 @@ Namespace CASHIERS.OM
             Return FnReply()
         End Function
 
-        ''' <summary>F draft, C confirm (tag = mode + action), A approve, R reject, E execute.</summary>
+        ''' <summary>F draft, C confirm (tag = mode + action), A approve, R reject.</summary>
         Public Function FnSetToDB(ByVal StrXML As String, ByVal AllowOverride As Boolean) As String()
             FnRead(StrXML)
             Select Case Right(FnEnt("evOprtnTag"), 1)

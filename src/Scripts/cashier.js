@@ -105,6 +105,7 @@ var objTB = {
             FnClickBtn('btnGHUHidden');
             return;
         }
+        if (l === 'P') window.print();
         FnClickBtn('btnToolHidden');
     }
 };

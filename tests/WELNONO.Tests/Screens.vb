@@ -5,10 +5,10 @@ Imports WELNONO.DAL_WELNONO
 ''' <summary>What a teller does on a cashier screen: toolbar letters, record picks, amounts and counts.</summary>
 Public Module Screens
 
-    Public Const OpeningUrl As String = "/UL_CashOpening_Add.aspx?ACR=NMVDFCAREZLPGHU&MID=HM6&SCR=CSHOPN&MPT=Home>Cashier>Cash Opening"
-    Public Const ClosureUrl As String = "/UL_CashClosure_Add.aspx?ACR=NMVDFCAREZLPGHU&MID=HM7&SCR=CSHCLS&MPT=Home>Cashier>Cash Closure"
-    Public Const BusActUrl As String = "/UL_CSHBusinessAct_Add.aspx?ACR=NMVDFCAREZLPGHU&MID=HM4&SCR=CSHBA&MPT=Home>Cashier>Cash Business Activity"
-    Public Const BusActCanUrl As String = "/UL_CSHBusinessAct_Add_can.aspx?ACR=NMVDFCAREZLPGHU&MID=HM4&SCR=CSHBAC&MPT=Home>Cashier>Cash Business Activity (2)"
+    Public Const OpeningUrl As String = "/UL_CashOpening_Add.aspx?ACR=NMVDFCARZLPGHU&MID=HM6&SCR=CSHOPN&MPT=Home>Cashier>Cash Opening"
+    Public Const ClosureUrl As String = "/UL_CashClosure_Add.aspx?ACR=NMVDFCARZLPGHU&MID=HM7&SCR=CSHCLS&MPT=Home>Cashier>Cash Closure"
+    Public Const BusActUrl As String = "/UL_CSHBusinessAct_Add.aspx?ACR=NMVDFCARZLPGHU&MID=HM4&SCR=CSHBA&MPT=Home>Cashier>Cash Business Activity"
+    Public Const BusActCanUrl As String = "/UL_CSHBusinessAct_Add_can.aspx?ACR=NMVDFCARZLPGHU&MID=HM4&SCR=CSHBAC&MPT=Home>Cashier>Cash Business Activity (2)"
     Public Const Receipt As String = "HM4_ABB,CSHRCP"
     Public Const Payment As String = "HM5,CSHPAY"
     Public ReadOnly OpnHeads() As String = {"Cash_In_Hand", "Vault_Transfer"}

@@ -12,7 +12,7 @@ Public Class StartTests
     <Fact>
     Public Sub MakerSeesExactlyTheTellerScreens()
         Dim hrefs As List(Of String) = Links(New SiteClient().Login("MAKER1"))
-        Assert.Contains("/UL_CashOpening_Add.aspx?ACR=NMVDFCAREZLPGHU&MID=HM6&SCR=CSHOPN&MPT=Home>Cashier>Cash Opening", hrefs)
+        Assert.Contains("/UL_CashOpening_Add.aspx?ACR=NMVDFCARZLPGHU&MID=HM6&SCR=CSHOPN&MPT=Home>Cashier>Cash Opening", hrefs)
         Dim screens = hrefs.Select(Function(l) Regex.Match(l, "MID=[^&]*&SCR=[^&]*").Value).OrderBy(Function(s) s).ToList
         Assert.Equal({"MID=HM4&SCR=CSHBA", "MID=HM4&SCR=CSHBAC", "MID=HM4_ABB&SCR=CSHRCP", "MID=HM5&SCR=CSHPAY", "MID=HM6&SCR=CSHOPN", "MID=HM7&SCR=CSHCLS"}, screens)
     End Sub
