@@ -38,6 +38,11 @@ Namespace CASHIERS.OM
                 Case "N"
                     FnSet("CSH_tInstLdgrHdr", "InsGrpID", DBNull.Value)
                     FnSet("TBLCONTROLDEF", "HDU_PK_ID", "")
+                    ' A new record has no amount rows, counted notes or grid rows.
+                    For Each Col As String In New String() {"BOXML", "HdrCnt", "TotalXML", "CSHDenmDetl_DenomXml", "CSHDenmDetl_DenomTot", "CSHDenmDetl_DenomResult",
+                                                            "CSHDenmDetl_DenomDet", "OprtnDet_GrdXml", "OprtnDet_TotXml", "OprtnDet_GridRecCnt", "OprtnDetl"}
+                        FnSet("TBLCONTROL", Col, DBNull.Value)
+                    Next
                     FnRecordStatus(Nothing)
                     FnDefaults()
                 Case "M", "V"

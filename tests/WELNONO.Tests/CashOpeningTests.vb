@@ -25,6 +25,8 @@ Public Class CashOpeningTests
         Assert.Equal(1610D, CDec(clsWELNONO.FnExecute("select sum(amount) from csh_tinstldgrdet where insgrpid = @p0", Id)))
         Assert.Equal(1610D, CDec(clsWELNONO.FnExecute("select sum(denom * cnt) from csh_tinstldgrdenom where insgrpid = @p0", Id)))
         Toolbar(site, "N")
+        Assert.Equal("", site.FieldValue("TTBCSHOpening$HdnXML"))
+        Assert.Equal("", site.FieldValue("DENCSHDenmDetl$HdnDenomXml"))
         Assert.Contains("<Validations>Cashier ID is mandatory</Validations>", Message(Toolbar(site, "C", New Dictionary(Of String, String) From {{"CBOCshrID", ""}})))
     End Sub
 
