@@ -107,16 +107,8 @@ Namespace CASHIERS.OM
             FnRead(StrXML)
             FnDefaults(CtlName <> "TXTAcctID")
             Dim AcctID As String = FnFld("CSH_tInstLdgrHdr", "AcctID")
-            If AcctID <> "" Then
-                Dim ds As DataSet = clsWELNONO.FnGetDataSet("select acctname, prdid, coalesce(cusid, '') from account where acctid = @p0", AcctID)
-                If ds.Tables(0).Rows.Count = 0 Then
-                    Messages.Add(FnCaption("AcctID") & " " & AcctID & " does not exist")
-                    FnSet("CSH_tInstLdgrHdr", "DAcctID", "")
-                Else
-                    FnSet("CSH_tInstLdgrHdr", "DAcctID", ds.Tables(0).Rows(0)(0))
-                    FnSet("CSH_tInstLdgrHdr", "PrdID", ds.Tables(0).Rows(0)(1))
-                    FnSet("TBLCONTROL", "CusID", ds.Tables(0).Rows(0)(2))
-                End If
+            If AcctID <> "" AndAlso Not FnAccount() Then
+                Messages.Add(FnCaption("AcctID") & " " & AcctID & " does not exist")
             End If
             Return FnReply()
         End Function
@@ -297,6 +289,19 @@ Namespace CASHIERS.OM
             Next
         End Sub
 
+        ''' <summary>The account's name, product and customer; False, with no name, when the account does not exist.</summary>
+        Private Function FnAccount() As Boolean
+            Dim ds As DataSet = clsWELNONO.FnGetDataSet("select acctname, prdid, coalesce(cusid, '') from account where acctid = @p0", FnFld("CSH_tInstLdgrHdr", "AcctID"))
+            If ds.Tables(0).Rows.Count = 0 Then
+                FnSet("CSH_tInstLdgrHdr", "DAcctID", "")
+                Return False
+            End If
+            FnSet("CSH_tInstLdgrHdr", "DAcctID", ds.Tables(0).Rows(0)(0))
+            FnSet("CSH_tInstLdgrHdr", "PrdID", ds.Tables(0).Rows(0)(1))
+            FnSet("TBLCONTROL", "CusID", ds.Tables(0).Rows(0)(2))
+            Return True
+        End Function
+
         Private Function FnCount(ByVal OprID As String, ByVal Statuses As String, ByVal CshrID As String, ByVal CyID As String, ByVal BusnDt As Date, ByVal Own As Integer) As Long
             Return CLng(clsWELNONO.FnExecute("select count(*) from csh_tinstldgrhdr where oprid = @p0 and strpos(@p1, recstatus) > 0 and cshrid = @p2 and cyid = @p3 and busndt = @p4 and insgrpid <> @p5",
                 OprID, Statuses, CshrID, CyID, BusnDt, Own))
@@ -385,6 +390,7 @@ Namespace CASHIERS.OM
             For Each Col As String In New String() {"CshrID", "CyID", "AcctID", "OprID", "PrdID", "BrID", "CVType", "TokenNo"}
                 FnSet("CSH_tInstLdgrHdr", Col, If(IsDBNull(dr(Col.ToLower)), "", dr(Col.ToLower)))
             Next
+            FnAccount()
             FnSet("CSH_tInstLdgrHdr", "BusnDt", Format(dr("busndt"), Global_asax.DateFormat))
             FnSet("TBLCONTROL", "ChkForIDH", If(IsDBNull(dr("chkforidh")), "", dr("chkforidh")))
             FnSet("TBLCONTROL", "BOXML", If(IsDBNull(dr("boxml")), "", dr("boxml")))

@@ -133,6 +133,7 @@ Public Class BusinessActivityTests
         Answer(site, "OK")
         Pick(site, "G", Draft)
         Assert.Equal("RCP", site.FieldValue("TXTOprID"))
+        Assert.Equal("Ravi Kumar", site.FieldValue("DTXTAcctID"))
         Assert.Contains("SB1001", site.FieldValue("HDNOprtnDetl"))
         Assert.Contains("confirmed", Message(Toolbar(site, "C", New Dictionary(Of String, String) From {{"DENCSHDenmDetl$HdnDenomXml", Counts("INR", 10, 4)}})))
         Authorise("CHECKER1", BusActUrl, Draft, "A")
