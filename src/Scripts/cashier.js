@@ -106,6 +106,7 @@ var objTB = {
             return;
         }
         if (l === 'P') window.print();
+        if (l === 'N') document.querySelectorAll('div.ttbo').forEach(function (bo) { FnSetVal(bo.id + '_HdnXML', ''); });
         FnClickBtn('btnToolHidden');
     }
 };
