@@ -159,7 +159,7 @@ Partial Public Class UL_CashOpening_Add
 				End If
 
 				If Left(FnRtnColValue("evOprtnTag"), 1) <> "V" Then
-					BtnParent.Visible = True
+					BtnParent.Visible = IsChildPage
 					If IsChildPage = True Then
 						BtnParent.Visible = True
 						FnInitDataset()
@@ -460,7 +460,7 @@ Partial Public Class UL_CashOpening_Add
 				If ViewState("IsFromEvent") <> "True" Then
 					If ToolTxt.Value = "C" Then
 						'To show the existing record in edit mode but Window should not act like edit page
-						If FnIsMsgTypeExist(UCase(ViewState("StrRtnErrMsg")), UCase("Process")) Then
+						If FnIsMsgTypeExist(ViewState("StrRtnErrMsg"), "Process") Then
 							' Only pages with child pages save the current tag and switch the
 							' previous action to "M". Lines below then apply that action.
 							If blnHasChildPage Then

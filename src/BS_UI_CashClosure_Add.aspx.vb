@@ -143,12 +143,11 @@ Partial Public Class UL_CashClosure_Add
                 Dim StrTempPrAc() As String = New String(2) {}
                 Dim intcnt As Integer
                 For intcnt = 0 To IntArryCnt
-                    ' Empty entries and entries with an empty key are skipped. Each other entry
-                    ' must contain "|", or index 1 is out of range. Any text after a second "|" is
-                    ' dropped.
+                    ' Empty entries, entries with an empty key and entries with no "|" are
+                    ' skipped. Any text after a second "|" is dropped.
                     If StrTempArry(intcnt) <> "" Then
                         StrTempPrAc = FnSplit(StrTempArry(intcnt), "|")
-                        If StrTempPrAc(0) <> "" Then
+                        If StrTempPrAc.Length > 1 And StrTempPrAc(0) <> "" Then
                             Session(StrTempPrAc(0)) = StrTempPrAc(1)
                         End If
                     End If
@@ -262,9 +261,8 @@ Partial Public Class UL_CashClosure_Add
                 CBHdt = Nothing
             End If
 
-            ' The previously selected value must still be in the reloaded list. Otherwise
-            ' FindByValue returns Nothing and setting Selected throws.
-            ctrlName.Items.FindByValue(FnChkDBNull(strCBVI, "String")).Selected = True
+            ' The previously selected value is kept when the reloaded list still has it.
+            If Not ctrlName.Items.FindByValue(FnChkDBNull(strCBVI, "String")) Is Nothing Then ctrlName.Items.FindByValue(FnChkDBNull(strCBVI, "String")).Selected = True
 
         Catch
             Throw
@@ -397,8 +395,8 @@ Partial Public Class UL_CashClosure_Add
             CBOCshrID.Items.FindByValue(dsRetChksmry.Tables(0).Rows(0)(0)).Selected = True
 
             ' Position 2 is the mode: "C" becomes "M", empty becomes "Z", and anything else is
-            ' used as given. With fewer than two parts the mode is "Z".
-            If StrArry.Length > 1 Then
+            ' used as given. With fewer than three parts the mode is "Z".
+            If StrArry.Length > 2 Then
                 strtemp = StrArry(2)
                 If strtemp = "C" Then
                     ToolTxt.Value = "M"

@@ -386,6 +386,7 @@ Partial Class UL_CSHBusinessAct_Add_can
                 .Item("OprID") = ""
                 .Item("DAcctID") = ""
                 .Item("AcctID") = ""
+                .Item("TokenNo") = ""
                 .Item("PrdID") = ""
             End With
             drwTypCodHdr = Nothing
@@ -541,9 +542,9 @@ Partial Class UL_CSHBusinessAct_Add_can
             TTBCSHBusnsAct.GetAcctID = TXTAcctID.Text.ToString
             Dim strPendingScript As String
             ' The pending-items script is added only when AppropReq, loaded into ShowPending, is
-            ' exactly "Y".
+            ' exactly "Y". It runs where it stands, so the OnLoad defined above is kept.
             If TTBCSHBusnsAct.ShowPending = "Y" Then
-                strPendingScript = "<SCRIPT language='javascript'>function OnLoad(){FnShowPendingDet('TTBCSHBusnsAct');} </SCRIPT>"
+                strPendingScript = "<SCRIPT language='javascript'>FnShowPendingDet('TTBCSHBusnsAct');</SCRIPT>"
                 RegisterStartupScript("Pending", strPendingScript)
             End If
 

@@ -439,7 +439,7 @@ Partial Public Class UL_CashClosure_Add
     End Sub
 
     Private Sub ProcAsgnCaptn(ByRef xmlDoc As XmlDocument, ByVal DView As DataView)
-        Dim strModuleCode As String
+        Dim strModuleCode As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
         Try
             Dim dvRow, Ubnd As Integer
             Dim xmlNodeList As XmlNodeList

@@ -162,6 +162,7 @@ Public Class OM_CSHInstLdgr
 
             objXMLMsg.FuncGetXMLString(XMLString, ColnEntVar, dsFlds, strerrmsg, "")
             StrMNuID = objBnkSysGen.FnRtnEntColValue(ColnEntVar, "evMnuId")
+            strScrId = objBnkSysGen.FnRtnEntColValue(ColnEntVar, "evScrId")
 
 
             If StrMNuID = "HM4" Then
@@ -307,7 +308,7 @@ Public Class OM_CSHInstLdgr
                             End If
 
                         Next
-                        BOCtrlLst = BOCtrlLst.Remove(BOCtrlLst.Length - 1, 1)
+                        If BOCtrlLst <> "" Then BOCtrlLst = BOCtrlLst.Remove(BOCtrlLst.Length - 1, 1)
                         DynXML = "<table " & "id='TTBCSHBusnsAct_CtrlTable' class='THeading' width='100%' border='0'>" & vbCrLf _
                                       & DynXML & vbCrLf _
                                       & "</table>"
@@ -600,7 +601,7 @@ Public Class OM_CSHInstLdgr
                         End If
 
                     Next
-                    BOCtrlLst = BOCtrlLst.Remove(BOCtrlLst.Length - 1, 1)
+                    If BOCtrlLst <> "" Then BOCtrlLst = BOCtrlLst.Remove(BOCtrlLst.Length - 1, 1)
                     DynXML = "<table " & "id='TTBCSHBusnsAct_CtrlTable' class='THeading' width='100%' border='0'>" & vbCrLf _
                                   & DynXML & vbCrLf _
                                   & "</table>"

@@ -97,6 +97,7 @@ Public Function FnBtnCloseForAJAX(ByVal evScrId As String, ByVal StrMnuId As Str
 
             objXMLMsg.FuncGetXMLString(XMLString, ColnEntVar, dsFlds, strerrmsg)
             Dim strevMnuId As String = objBnkSysGen.FnRtnEntColValue(ColnEntVar, "evMnuId")
+            strevScrId = objBnkSysGen.FnRtnEntColValue(ColnEntVar, "evScrId")
             Dim ArrMnuVal() As String
             If strevMnuId = "HM4" Then
                 ArrMnuVal = New String(1) {}
@@ -212,7 +213,7 @@ Public Function FnBtnCloseForAJAX(ByVal evScrId As String, ByVal StrMnuId As Str
                                 strTxnAmount += strBOGrdTbl + "_TXT" + BusnStr + "." + BusnStr + ":"
                             End If
                         Next
-                        BusiColTxtStr = BusiColTxtStr.Remove(BusiColTxtStr.Length - 1, 1)
+                        If BusiColTxtStr <> "" Then BusiColTxtStr = BusiColTxtStr.Remove(BusiColTxtStr.Length - 1, 1)
                         ChkStr = "<table id='TTBCSHBusnsAct_CtrlTable' class='THeading' width='100%' border='0'>" + vbCrLf + ChkStr + vbCrLf + "</table>"
 
                         StrColstr = objBusnsOpts.Fn_BuildClmStr(dsFlds.Tables("TBLCONTROL").Rows(0)("BusnColumns")) + BusiColStr
@@ -425,7 +426,7 @@ Public Function FnBtnCloseForAJAX(ByVal evScrId As String, ByVal StrMnuId As Str
                             strTxnAmount += strBOGrdTbl + "_TXT" + BusnStr + "." + BusnStr + ":"
                         End If
                     Next
-                    BusiColTxtStr = BusiColTxtStr.Remove(BusiColTxtStr.Length - 1, 1)
+                    If BusiColTxtStr <> "" Then BusiColTxtStr = BusiColTxtStr.Remove(BusiColTxtStr.Length - 1, 1)
                     ChkStr = "<table id='TTBCSHBusnsAct_CtrlTable' class='THeading' width='100%' border='0'>" + vbCrLf + ChkStr + vbCrLf + "</table>"
 
                     StrColstr = objBusnsOpts.Fn_BuildClmStr(dsFlds.Tables("TBLCONTROL").Rows(0)("BusnColumns")) + BusiColStr

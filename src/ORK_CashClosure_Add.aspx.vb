@@ -138,7 +138,7 @@ Partial Public Class UL_CashClosure_Add
                         defEvent = "ok"
                         btnType = "ok"
                     Case "C", "A"
-                        If FnIsMsgTypeExist(UCase(StrRtnErrMsg), UCase("BRExceptions")) Then
+                        If FnIsMsgTypeExist(StrRtnErrMsg, "BRExceptions") Then
                             StrRtnErrMsg = FnSetTagValue(StrRtnErrMsg, "MSGVALUE", " Do You Want to Continue? ")
                             defFocus = "yesno"
                             defEvent = "yes"
@@ -153,8 +153,8 @@ Partial Public Class UL_CashClosure_Add
             If Action = "E" And FnGetTagValue(StrRtnErrMsg, "MSGVALUE") = "" Then
                 FnRetriveFromDs()
             Else
-                StrVal = "<SCRIPT language='javascript'>FnDispMsg('" & StrRtnErrMsg & "','','','" & defFocus & "', 'Alert',true,'" & defEvent & "','" & btnType & "');"
-                If AfterTbAction = True And FnIsMsgTypeExist(UCase(StrRtnErrMsg), UCase("Process")) Then
+                StrVal = "<SCRIPT language='javascript'>FnDispMsg('" & HttpUtility.JavaScriptStringEncode(StrRtnErrMsg) & "','','','" & defFocus & "', 'Alert',true,'" & defEvent & "','" & btnType & "');"
+                If AfterTbAction = True And FnIsMsgTypeExist(StrRtnErrMsg, "Process") Then
                     If ViewState("ScrType") <> Nothing Then
                         StrScrType = ViewState("ScrType")
                     Else
@@ -167,7 +167,7 @@ Partial Public Class UL_CashClosure_Add
                     HdnScrType.Value = Trim(StrScrType)
                     StrVal = StrVal & "FnAfterTBaction('" & Trim(StrScrType) & "');"
                 Else
-                    If FnIsMsgTypeExist(UCase(StrRtnErrMsg), UCase("Validations")) Then
+                    If FnIsMsgTypeExist(StrRtnErrMsg, "Validations") Then
                         ToolTxt.Value = ViewState("PreTBAction")
                         If ViewState("ScrType") <> Nothing Then
                             StrScrType = ViewState("ScrType")

@@ -362,6 +362,7 @@ Partial Public Class UL_CSHBusinessAct_Add
             Dim intCnt As Integer
             'Table name - Prefix
             strTblName = "DETAIL"
+            strComp = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
             For intCnt = 0 To DView.Count - 1
                 strXpath = strTblName & "/Table" & "[PageCtlName='" & Mid(DView(intCnt)("Name"), strComp.Length + 2) & "']" & "/" & "PageCtlName"
                 Node = xmlDoc.SelectSingleNode(strXpath)
@@ -493,6 +494,14 @@ Public Function FnSelectGridAJAX(ByVal strOprtnDet As String, ByVal strSeldRecCn
                         ElseIf objdr("OprtnID") = strOprID And objdr("AcctID") <> strAcctID Then
                             objdsRstrnt = New DataSet
                             strStringRead = objdr("XMLStr")
+                            strStringRead = strStringRead.Replace("&lt;", "<")
+                            strStringRead = strStringRead.Replace("&gt;", ">")
+                            strStringRead = strStringRead.Replace("&amp;gt;", ">")
+                            strStringRead = strStringRead.Replace("&amp;lt;", "<")
+                            strStringRead = strStringRead.Replace("&amp;quot;", Chr(34))
+                            strStringRead = strStringRead.Replace("&amp;#xA", "")
+                            strStringRead = strStringRead.Replace("&amp;#xD", "")
+                            strStringRead = strStringRead.Replace("&amp;#x9", "")
                             objdsRstrnt = objTdll.FnXMLToDS(strStringRead, "")
 
                             ' A row for the same operation with another account still qualifies
@@ -509,10 +518,17 @@ Public Function FnSelectGridAJAX(ByVal strOprtnDet As String, ByVal strSeldRecCn
                                 strStringRead = strStringRead.Replace("&amp;#x9", "")
                                 objdsRstrnt = objTdll.FnXMLToDS(strStringRead, "")
                                 Exit For
+                            Else
+                                objdsRstrnt = Nothing
                             End If
                         End If
                     End If
                 Next
+            End If
+            ' No row of the operation and account: the selection is an empty batch.
+            If objdsRstrnt Is Nothing Then
+                objdsRstrnt = New DataSet
+                objdsRstrnt.Tables.Add()
             End If
             ' The reply is a single-row ITEMDET table. BusnsXML holds the matched record in
             ' attribute format and HdrCnt holds its row count.

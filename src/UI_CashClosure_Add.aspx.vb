@@ -454,7 +454,7 @@ Partial Public Class UL_CashClosure_Add
                 If ViewState("IsFromEvent") <> "True" Then
 
                     If ToolTxt.Value = "C" Then
-                        If Me.FnIsMsgTypeExist(UCase(ViewState("StrRtnErrMsg")), UCase("Process")) Then
+                        If Me.FnIsMsgTypeExist(ViewState("StrRtnErrMsg"), "Process") Then
                             ' When a confirm returns a Process message and this page has a child
                             ' page, the current tag is kept in OprtnTagTemp and the previous
                             ' action becomes "M".

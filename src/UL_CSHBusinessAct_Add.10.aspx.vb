@@ -105,7 +105,7 @@ Inherits System.Web.UI.Page
             FnGetOMTaskGroup(dsFlds)
             Dim dsFromServer As New DataSet
             ' Mode "M" with operation-detail XML only. More than one row shows DivGRDOprtnDet,
-            ' exactly one row hides the grid inside TTBCSHBusnsAct, and zero rows or no tables
+            ' exactly one row shows the grid inside TTBCSHBusnsAct, and zero rows or no tables
             ' change nothing.
             If (ToolTxt.Value = "M" And HDNOprtnDetl.Value <> "") Then
                 FnGridLoad()
@@ -318,6 +318,7 @@ Inherits System.Web.UI.Page
                 .Item("OprID") = ""
                 .Item("DAcctID") = ""
                 .Item("AcctID") = ""
+                .Item("TokenNo") = ""
                 .Item("PrdID") = ""
             End With
             If dsFlds.Tables("TBLCONTROL").Rows.Count <= 0 Then

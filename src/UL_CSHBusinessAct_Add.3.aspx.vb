@@ -61,7 +61,7 @@ Partial Public Class UL_CSHBusinessAct_Add
                 ' and "False".
                 If ViewState.Item("IsFromEvent") <> "True" Then
                     If ToolTxt.Value = "C" Then
-                        If FnIsMsgTypeExist(UCase(ViewState.Item("StrRtnErrMsg")), UCase("Process")) Then
+                        If FnIsMsgTypeExist(ViewState.Item("StrRtnErrMsg"), "Process") Then
                             If blnHasChildPage = True Then
                                 ' The current tag is kept and the earlier action is forced to "M",
                                 ' so the restore below uses "M".

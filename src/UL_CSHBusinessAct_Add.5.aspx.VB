@@ -160,15 +160,15 @@ Partial Public Class UL_CSHBusinessAct_Add
         Dim strMnuLink, strMnuLinkHref, strMnuCllr, strMnuPth, strMnuType As String
         Try
             objOM = ObjOmMgr.FnGetUpMenuDetl(FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) + Session("evUsrId") + Now.TimeOfDay.ToString, FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Session("evUsrId"), Session("evJobRole"))
-            If objOM.Tables.Count > 0 Then
+            If objOM.Tables.Count > 0 AndAlso objOM.Tables(0).Rows.Count > 0 Then
                 Dim dr As DataRow = objOM.Tables(0).Rows(0)
                 strMnuPth = HdnPageQryStrVal.Value
-                HdnPageQryStrVal.Value = FnChkDBNull(dr("MId").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(dr("ScrId").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(dr("MenuPath").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(dr("AccessRights").Trim, "String")
-                strMnuLinkHref = FnChkDBNull(dr("link").Trim, "String")
-                strMnuType = FnChkDBNull(dr("MnuType").Trim, "String")
+                HdnPageQryStrVal.Value = FnChkDBNull(dr("MId"), "String") + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(dr("ScrId"), "String") + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(dr("MenuPath"), "String") + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(dr("AccessRights"), "String")
+                strMnuLinkHref = FnChkDBNull(dr("link"), "String")
+                strMnuType = FnChkDBNull(dr("MnuType"), "String")
                 If strMnuType = "M" Then
                     strMnuLink = strMnuLinkHref
                 Else
@@ -191,15 +191,15 @@ Partial Public Class UL_CSHBusinessAct_Add
         Dim strMnuLink, strMnuLinkHref, strMnuCllr, strMnuPth, strMnuType As String
         Try
             objOM = ObjOmMgr.FnGetTopMenuDetl(FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) + Session("evUsrId") + Now.TimeOfDay.ToString, FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Session("evUsrId"), Session("evJobRole"))
-            If objOM.Tables.Count > 0 Then
+            If objOM.Tables.Count > 0 AndAlso objOM.Tables(0).Rows.Count > 0 Then
                 Dim dr As DataRow = objOM.Tables(0).Rows(0)
                 strMnuPth = HdnPageQryStrVal.Value
-                HdnPageQryStrVal.Value = FnChkDBNull(dr("MId").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(dr("ScrId").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(dr("MenuPath").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(dr("AccessRights").Trim, "String")
-                strMnuLinkHref = FnChkDBNull(dr("link").Trim, "String")
-                strMnuType = FnChkDBNull(dr("MnuType").Trim, "String")
+                HdnPageQryStrVal.Value = FnChkDBNull(dr("MId"), "String") + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(dr("ScrId"), "String") + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(dr("MenuPath"), "String") + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(dr("AccessRights"), "String")
+                strMnuLinkHref = FnChkDBNull(dr("link"), "String")
+                strMnuType = FnChkDBNull(dr("MnuType"), "String")
                 If strMnuType = "M" Then
                     strMnuLink = strMnuLinkHref
                 Else

@@ -103,7 +103,7 @@ Partial Public Class UL_CSHBusinessAct_Add
                     Next
 
                 Else
-                    dblAmount = IIf(dscomp.Tables(0).Rows(intGrdCnt)("TxnAmount") = " ", 0, dscomp.Tables(0).Rows(intGrdCnt)("TxnAmount"))
+                    dblAmount = IIf(dscomp.Tables(0).Rows(intGrdCnt)("TxnAmount") = "", 0, dscomp.Tables(0).Rows(intGrdCnt)("TxnAmount"))
                 End If
 
                 If boolFind = False Then
@@ -356,7 +356,7 @@ Partial Public Class UL_CSHBusinessAct_Add
                     Next
 
                 Else
-                    dblAmount = IIf(dscomp.Tables(0).Rows(intGrdCnt)("TxnAmount") = " ", 0, dscomp.Tables(0).Rows(intGrdCnt)("TxnAmount"))
+                    dblAmount = IIf(dscomp.Tables(0).Rows(intGrdCnt)("TxnAmount") = "", 0, dscomp.Tables(0).Rows(intGrdCnt)("TxnAmount"))
                 End If
 
                 If boolFind = False Then
@@ -380,10 +380,7 @@ Partial Public Class UL_CSHBusinessAct_Add
                     End With
                     intrGrd = intrGrd + 1
                 Else
-                    If dscomp.Tables(0).Rows(intGrdCnt).Item("AcctID") = dsGrdAdd.Tables(0).Rows(intrGrd - 1).Item("AcctID") Then
-                        dsGrdAdd.Tables(0).Rows(intrGrd - 1).Item("Amount") = dblAmount
-
-                    End If
+                    dsGrdAdd.Tables(0).Rows(intCName).Item("Amount") = dblAmount
 
                 End If
 
@@ -403,7 +400,11 @@ Partial Public Class UL_CSHBusinessAct_Add
 
                 strgrdAddval = (objTdll.FnXMLInAttrFrmt(dsGrdAdd)).Replace("<NewDataSet>", "")
 
-                hdnOprtnDetl.Value = (hdnOprtnDetl.Value.ToString).Replace("</NewDataSet>", strgrdAddval)
+                If hdnOprtnDetl.Value = "<NewDataSet/>" Then
+                    hdnOprtnDetl.Value = "<NewDataSet>" & strgrdAddval
+                Else
+                    hdnOprtnDetl.Value = (hdnOprtnDetl.Value.ToString).Replace("</NewDataSet>", strgrdAddval)
+                End If
 
             End If
             GRDOprtnDet.GetGridXml = hdnOprtnDetl.Value

@@ -246,7 +246,7 @@ Partial Public Class UL_CSHBusinessAct_Add
                         StrDefEvent = "ok"
                     Case "C", "A"
                         'Exceptions-- this code will be useful from next CR, as of now assumes only errors
-                        blnIsBRException = FnIsMsgTypeExist(UCase(StrRtnErrMsg), UCase("BRExceptions"))
+                        blnIsBRException = FnIsMsgTypeExist(StrRtnErrMsg, "BRExceptions")
                         If blnIsBRException Then
                             StrRtnErrMsg = FnSetTagValue(StrRtnErrMsg, "MSGVALUE", " Do You Want to Continue? ")
                             StrBtnType = "yesno"
@@ -266,8 +266,8 @@ Partial Public Class UL_CSHBusinessAct_Add
                 Exit Function 'Exit function after retrieval if msg comes from db
             End If
             'Frames a string to show in msg page
-            StrOutput = "<SCRIPT language='javascript'>FnDispMsg('" & StrRtnErrMsg & "','','','" + StrBtnType + "', 'Alert',true,'" + StrDefFocus + "','" + StrDefEvent + "');"
-            If AfterTbAction And FnIsMsgTypeExist(UCase(StrRtnErrMsg), UCase("Process")) Then
+            StrOutput = "<SCRIPT language='javascript'>FnDispMsg('" & HttpUtility.JavaScriptStringEncode(StrRtnErrMsg) & "','','','" + StrBtnType + "', 'Alert',true,'" + StrDefFocus + "','" + StrDefEvent + "');"
+            If AfterTbAction And FnIsMsgTypeExist(StrRtnErrMsg, "Process") Then
                 Dim SCRTYPE As String
                 If Me.ViewState("ScrType") <> Nothing Then
                     SCRTYPE = CStr(Me.ViewState("ScrType"))
@@ -280,7 +280,7 @@ Partial Public Class UL_CSHBusinessAct_Add
                 End If
                 HdnScrType.Value = Trim(SCRTYPE) 'Updates Screentype value in toolbar 
                 StrOutput = StrOutput + "FnAfterTBaction('" & Trim(SCRTYPE) & "');"
-            ElseIf FnIsMsgTypeExist(UCase(StrRtnErrMsg), UCase("Validations")) Then
+            ElseIf FnIsMsgTypeExist(StrRtnErrMsg, "Validations") Then
                 Dim scrtype As String
                 ToolTxt.Value = CStr(Me.ViewState("PreTBAction"))
                 If Me.ViewState("ScrType") <> Nothing Then

@@ -259,7 +259,7 @@ Partial Public Class UL_CSHBusinessAct_Add
                     If AryListVal(Rowcnt) <> "" Then
                         ReDim SessVarival(2)
                         SessVarival = FnSplit(AryListVal(Rowcnt), "|")
-                        If SessVarival(0) <> "" Then
+                        If SessVarival.Length > 1 And SessVarival(0) <> "" Then
                             Session(SessVarival(0)) = SessVarival(1)
                         End If
                     End If
@@ -369,7 +369,7 @@ Partial Public Class UL_CSHBusinessAct_Add
                     End If
                 End With
             End If
-            ctrlName.Items.FindByValue(FnChkDBNull(strCmbValue, "String")).Selected = True                    'selecting the combovalue while changing the comlanguage
+            If Not ctrlName.Items.FindByValue(FnChkDBNull(strCmbValue, "String")) Is Nothing Then ctrlName.Items.FindByValue(FnChkDBNull(strCmbValue, "String")).Selected = True                    'selecting the combovalue while changing the comlanguage
         Catch
             Throw
         End Try
@@ -542,7 +542,7 @@ Partial Public Class UL_CSHBusinessAct_Add
             CBOCVType.ClearSelection()
             CBOCVType.Items.FindByValue(dsRtnValue.Tables(0).Rows(0)("OprType")).Selected = True
 
-            If AryLstKeyVal.Length > 1 Then
+            If AryLstKeyVal.Length > 2 Then
                 ' Maps "C" to "M" and an empty action to "Z". Any other code is used as the
                 ' toolbar mode unchanged.
                 Select Case AryLstKeyVal(2)

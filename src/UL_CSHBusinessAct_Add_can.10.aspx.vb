@@ -209,12 +209,12 @@ Partial Public Class UL_CSHBusinessAct_Add_can
                 Dim ilndex As Integer
 
                 ' The session string has the form "key|value,key|value". Blank entries and entries
-                ' with a blank key are skipped.
+                ' with a blank key or no "|" are skipped.
                 For ilndex = 0 To splitSessvalues.Length - 1
                     If splitSessvalues(ilndex) <> "" Then
                         Dim splitvalues(2) As String
                         splitvalues = FnSplit(splitSessvalues(ilndex), "|")
-                        If splitvalues(0) <> "" Then
+                        If splitvalues.Length > 1 And splitvalues(0) <> "" Then
                             Session(splitvalues(0)) = splitvalues(1)
                         End If
                     End If
@@ -319,9 +319,9 @@ Partial Public Class UL_CSHBusinessAct_Add_can
                 End If
                 dtListItem = Nothing
             End If
-            ' This keeps the earlier selection across the reload. When nothing was selected, the
-            ' blank value selects the "<Select>" entry added above.
-            ctrlName.Items.FindByValue(FnChkDBNull(strListItemValueOld, "String")).Selected = True
+            ' This keeps the earlier selection across the reload. When nothing was selected, or the
+            ' reloaded list no longer has it, "<Select>" stays selected.
+            If Not ctrlName.Items.FindByValue(FnChkDBNull(strListItemValueOld, "String")) Is Nothing Then ctrlName.Items.FindByValue(FnChkDBNull(strListItemValueOld, "String")).Selected = True
 
         Catch
             Throw
@@ -472,7 +472,7 @@ Partial Public Class UL_CSHBusinessAct_Add_can
             dsReadXmlCuac = objTdll.FnXMLToDS(sSplitP2(1), "")
             CBOCVType.ClearSelection()
             CBOCVType.Items.FindByValue(dsReadXmlCuac.Tables(0).Rows(0)("OprType")).Selected = True
-            If sSplitP1.Length > 1 Then
+            If sSplitP1.Length > 2 Then
                 ' Field 2 is the action code. "C" opens the record as "M", and a blank code opens
                 ' it as "Z".
                 Select Case sSplitP1(2)

@@ -71,7 +71,7 @@ Partial Public Class UL_CSHBusinessAct_Add_can
                     'If the process action returned a message that is the applicable in process state and the return value "blnHasChildPage" is true
                     'then do the actions needed to open the addional tabs.
                     If ToolTxt.Value = "C" Then
-                        If FnIsMsgTypeExist(UCase(Me.ViewState.Item("StrRtnErrMsg")), UCase("Process")) Then
+                        If FnIsMsgTypeExist(Me.ViewState.Item("StrRtnErrMsg"), "Process") Then
                             If blnHasChildPage Then
                                 ' Keeps the current operation tag and forces PreTBAction to "M",
                                 ' so the restore below puts the record in modify mode and the

@@ -203,15 +203,15 @@ Partial Public Class UL_CSHBusinessAct_Add_can
         Try
             dsMenu = New DataSet
             dsMenu = ObjOmMgr.FnGetUpMenuDetl(FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) + Session("evUsrId") + Now.TimeOfDay.ToString, FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Session("evUsrId"), Session("evJobRole"))
-            If dsMenu.Tables.Count > 0 Then
+            If dsMenu.Tables.Count > 0 AndAlso dsMenu.Tables(0).Rows.Count > 0 Then
                 drMenu = dsMenu.Tables(0).Rows(0)
                 PrevPageQry = HdnPageQryStrVal.Value
-                HdnPageQryStrVal.Value = FnChkDBNull(drMenu("MId").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(drMenu("ScrId").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(drMenu("MenuPath").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(drMenu("AccessRights").Trim, "String")
-                strTmp = FnChkDBNull(drMenu("link").Trim, "String")
-                strMnuType = FnChkDBNull(drMenu("MnuType").Trim, "String")
+                HdnPageQryStrVal.Value = FnChkDBNull(drMenu("MId"), "String") + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(drMenu("ScrId"), "String") + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(drMenu("MenuPath"), "String") + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(drMenu("AccessRights"), "String")
+                strTmp = FnChkDBNull(drMenu("link"), "String")
+                strMnuType = FnChkDBNull(drMenu("MnuType"), "String")
                 If strMnuType = "M" Then
                     StrMPath = strTmp
                 Else
@@ -240,15 +240,15 @@ Partial Public Class UL_CSHBusinessAct_Add_can
         Try
             dsMenu = New DataSet
             dsMenu = ObjOmMgr.FnGetTopMenuDetl(FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) + Session("evUsrId") + Now.TimeOfDay.ToString, FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Session("evUsrId"), Session("evJobRole"))
-            If dsMenu.Tables.Count > 0 Then
+            If dsMenu.Tables.Count > 0 AndAlso dsMenu.Tables(0).Rows.Count > 0 Then
                 drMenu = dsMenu.Tables(0).Rows(0)
                 PrevPageQry = HdnPageQryStrVal.Value
-                HdnPageQryStrVal.Value = FnChkDBNull(drMenu("MId").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(drMenu("ScrId").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(drMenu("MenuPath").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(drMenu("AccessRights").Trim, "String")
-                strTmp = FnChkDBNull(drMenu("link").Trim, "String")
-                strMnuType = FnChkDBNull(drMenu("MnuType").Trim, "String")
+                HdnPageQryStrVal.Value = FnChkDBNull(drMenu("MId"), "String") + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(drMenu("ScrId"), "String") + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(drMenu("MenuPath"), "String") + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(drMenu("AccessRights"), "String")
+                strTmp = FnChkDBNull(drMenu("link"), "String")
+                strMnuType = FnChkDBNull(drMenu("MnuType"), "String")
                 If strMnuType = "M" Then
                     StrMPath = strTmp
                 Else

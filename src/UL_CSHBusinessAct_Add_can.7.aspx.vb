@@ -377,7 +377,7 @@ Partial Public Class UL_CSHBusinessAct_Add_can
 
     End Sub
     Private Sub ProcAsgnCaptn(ByRef xmlDoc As XmlDocument, ByVal DView As DataView)
-        Dim endstr As String
+        Dim endstr As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
         Try
 
             Dim K As Integer
@@ -527,8 +527,15 @@ Partial Public Class UL_CSHBusinessAct_Add_can
                         ElseIf drComnGrid.Item("OprtnID") = strOprID And drComnGrid.Item("AcctID") <> strAcctID Then
                             dsReqd = New DataSet
                             strXML = drComnGrid.Item("XMLStr")
-                            ' The raw XMLStr is parsed first, without unescaping, only to read
-                            ' IsIDH and Prdid.
+                            ' XMLStr is parsed first only to read IsIDH and Prdid.
+                            strXML = strXML.Replace("&lt;", "<")
+                            strXML = strXML.Replace("&gt;", ">")
+                            strXML = strXML.Replace("&amp;gt;", ">")
+                            strXML = strXML.Replace("&amp;lt;", "<")
+                            strXML = strXML.Replace("&amp;quot;", Chr(34))
+                            strXML = strXML.Replace("&amp;#xA", "")
+                            strXML = strXML.Replace("&amp;#xD", "")
+                            strXML = strXML.Replace("&amp;#x9", "")
                             dsReqd = objTdll.FnXMLToDS(strXML, "")
                             ' When IsIDH = "Y", an account given as the product ID matches a row
                             ' with a different AcctID.
@@ -546,6 +553,7 @@ Partial Public Class UL_CSHBusinessAct_Add_can
                             Else
                                 ' A qualifying row whose operation or account does not match falls
                                 ' through to keep scanning.
+                                dsReqd = Nothing
                                 GoTo nxt
                             End If
 
@@ -561,8 +569,11 @@ nxt:                    Continue For
                 Next
             End If
 
-            ' dsReqd is read below without a Nothing check, so strOprtnDet must contain a matching
-            ' row.
+            ' No row of the operation and account: the selection is an empty batch.
+            If dsReqd Is Nothing Then
+                dsReqd = New DataSet
+                dsReqd.Tables.Add()
+            End If
             Dim dsShowGridXml As DataSet = New DataSet
             dsShowGridXml.Tables.Add("Table")
             Dim dccol As DataColumnCollection

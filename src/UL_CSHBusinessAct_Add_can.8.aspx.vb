@@ -84,7 +84,7 @@ Partial Public Class UL_CSHBusinessAct_Add_can
                     Next
                 Else
                     'DT0140 - added to change condition 27-Sep-2011
-                    dblAmount = IIf(funXmlDs.Tables(0).Rows(intCnt).Item("TxnAmount") = " ", 0, funXmlDs.Tables(0).Rows(intCnt).Item("TxnAmount"))
+                    dblAmount = IIf(funXmlDs.Tables(0).Rows(intCnt).Item("TxnAmount") = "", 0, funXmlDs.Tables(0).Rows(intCnt).Item("TxnAmount"))
 
                 End If
 
@@ -322,7 +322,7 @@ Partial Public Class UL_CSHBusinessAct_Add_can
                         If funXmlDs.Tables(0).Rows(intCnt).Item("AcctID") = funDs.Tables(0).Rows(intCnt2).Item("AcctID") And _
                         funXmlDs.Tables(0).Rows(intCnt).Item("CyID") = funDs.Tables(0).Rows(intCnt2).Item("Cy") Then
 
-                            dblAmount = CDbl(funXmlDs.Tables(0).Rows(intCnt).Item("TxnAmount")) + dblAmount
+                            dblAmount = CDbl(funXmlDs.Tables(0).Rows(intCnt).Item("TxnAmount")) + CDbl(funDs.Tables(0).Rows(intCnt2).Item("Amount"))
 
                             funFound = True
                             Exit For
@@ -331,7 +331,7 @@ Partial Public Class UL_CSHBusinessAct_Add_can
                     Next
                 Else
                     'DT0140 - added to change condition 27-Sep-2011
-                    dblAmount = IIf(funXmlDs.Tables(0).Rows(intCnt).Item("TxnAmount") = " ", 0, funXmlDs.Tables(0).Rows(intCnt).Item("TxnAmount"))
+                    dblAmount = IIf(funXmlDs.Tables(0).Rows(intCnt).Item("TxnAmount") = "", 0, funXmlDs.Tables(0).Rows(intCnt).Item("TxnAmount"))
 
                 End If
 
@@ -361,9 +361,7 @@ Partial Public Class UL_CSHBusinessAct_Add_can
 
                     intCnt1 = intCnt1 + 1
                 Else
-                    If funXmlDs.Tables(0).Rows(intCnt).Item("AcctID") = funDs.Tables(0).Rows(intCnt1 - 1).Item("AcctID") Then
-                        funDs.Tables(0).Rows(intCnt1 - 1).Item("Amount") = dblAmount
-                    End If
+                    funDs.Tables(0).Rows(intCnt2).Item("Amount") = dblAmount
 
                 End If
             Next
@@ -378,7 +376,11 @@ Partial Public Class UL_CSHBusinessAct_Add_can
                 ' Same merge as in FnAddtoGridAJAX: the new rows are inserted where the grid XML's
                 ' closing tag was.
                 strGrdXml = objTdll.FnXMLInAttrFrmt(funDs).Replace("<NewDataSet>", "")
-                HDNOprtnDetl.Value = HDNOprtnDetl.Value.ToString.Replace("</NewDataSet>", strGrdXml)
+                If HDNOprtnDetl.Value = "<NewDataSet/>" Then
+                    HDNOprtnDetl.Value = "<NewDataSet>" & strGrdXml
+                Else
+                    HDNOprtnDetl.Value = HDNOprtnDetl.Value.ToString.Replace("</NewDataSet>", strGrdXml)
+                End If
             End If
             ' The merged XML is written back so the grid shows old and new rows together.
             GRDOprtnDet.GetGridXml = HDNOprtnDetl.Value

@@ -252,10 +252,9 @@ Partial Class UL_CSHBusinessAct_Add_can
                         defEvent = "ok"
                         defFocus = "ok"
                     Case "C", "A"
-                        ' Both sides are upper-cased, so tag names match regardless of case. A
-                        ' business-rule exception on "C" or "A" turns the box into a yes/no prompt
-                        ' with a continue question appended.
-                        If FnIsMsgTypeExist(UCase(StrRtnErrMsg), UCase("BRExceptions")) Then
+                        ' A business-rule exception on "C" or "A" turns the box into a yes/no
+                        ' prompt with a continue question appended.
+                        If FnIsMsgTypeExist(StrRtnErrMsg, "BRExceptions") Then
                             StrRtnErrMsg = FnSetTagValue(StrRtnErrMsg, "MSGVALUE", " Do You Want to Continue? ")
                             btnType = "yesno"
                             defFocus = "yes"
@@ -276,7 +275,7 @@ Partial Class UL_CSHBusinessAct_Add_can
 
             strMsgScript = "<SCRIPT language='javascript'>FnDispMsg('" + HttpUtility.JavaScriptStringEncode(StrRtnErrMsg) + "','','','" + HttpUtility.JavaScriptStringEncode(btnType) + "', 'Alert',true,'" + HttpUtility.JavaScriptStringEncode(defFocus) + "','" + HttpUtility.JavaScriptStringEncode(defEvent) + "');"
             'Clear All Screen Data When 
-            If AfterTbAction And FnIsMsgTypeExist(UCase(StrRtnErrMsg), UCase("Process")) Then
+            If AfterTbAction And FnIsMsgTypeExist(StrRtnErrMsg, "Process") Then
                 ' Screen type comes from ViewState when set, otherwise "Y" if the screen has child
                 ' pages, otherwise "N".
                 If Not Me.ViewState("ScrType") = Nothing Then
@@ -288,7 +287,7 @@ Partial Class UL_CSHBusinessAct_Add_can
                 End If
                 HdnScrType.Value = Trim(ScrType)
                 strMsgScript += "FnAfterTBaction('" + Trim(ScrType) + "');"
-            ElseIf FnIsMsgTypeExist(UCase(StrRtnErrMsg), UCase("Validations")) Then
+            ElseIf FnIsMsgTypeExist(StrRtnErrMsg, "Validations") Then
                 ' On a validation message the toolbar action from before this request is restored
                 ' from ViewState, and the toolbar is rebuilt for that state.
                 ToolTxt.Value = Me.ViewState("PreTBAction")

@@ -72,7 +72,7 @@ Partial Public Class UL_CashClosure_Add
             RegisterStartupScript("Approp", strChldSpnFunc)
 
             'showing pending details automatically without doing control trigger
-            TTBCSHClosure.GetAcctID = CBOCyID.SelectedItem.Value.ToString
+            TTBCSHClosure.GetAcctID = TXTAcctID.Text.ToString
             
             If TTBCSHClosure.ShowPending = "Y" Then
                 Dim strStartup As String = "<SCRIPT language='javascript'>function OnLoad(){FnShowPendingDet('TTBCSHClosure');} OnLoad()</SCRIPT>"
@@ -257,15 +257,15 @@ Partial Public Class UL_CashClosure_Add
 
         Try
             dsMenuPathdetl = ObjOmMgr.FnGetUpMenuDetl(FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) + Session("evUsrId") + Now.TimeOfDay.ToString, FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Session("evUsrId"), Session("evJobRole"))
-            If dsMenuPathdetl.Tables.Count > 0 Then
+            If dsMenuPathdetl.Tables.Count > 0 AndAlso dsMenuPathdetl.Tables(0).Rows.Count > 0 Then
                 With dsMenuPathdetl.Tables(0).Rows(0)
                     strPageQryStrVal = HdnPageQryStrVal.Value
-                    HdnPageQryStrVal.Value = FnChkDBNull(.Item("MId").Trim, "String") + "|"
-                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("ScrId").Trim, "String") + "|"
-                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("MenuPath").Trim, "String") + "|"
-                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("AccessRights").Trim, "String")
-                    strLnkUp = FnChkDBNull(.Item("link").Trim, "String")
-                    strMnuType = FnChkDBNull(.Item("MnuType").Trim, "String")
+                    HdnPageQryStrVal.Value = FnChkDBNull(.Item("MId"), "String") + "|"
+                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("ScrId"), "String") + "|"
+                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("MenuPath"), "String") + "|"
+                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("AccessRights"), "String")
+                    strLnkUp = FnChkDBNull(.Item("link"), "String")
+                    strMnuType = FnChkDBNull(.Item("MnuType"), "String")
                     If strMnuType = "M" Then
                         lnkOpen = strLnkUp
                     Else
@@ -293,15 +293,15 @@ Partial Public Class UL_CashClosure_Add
         Dim strPageQryStrVal As String
         Try
             dsMenuPathdetl = ObjOmMgr.FnGetTopMenuDetl(FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) + Session("evUsrId") + Now.TimeOfDay.ToString, FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Session("evUsrId"), Session("evJobRole"))
-            If dsMenuPathdetl.Tables.Count > 0 Then
+            If dsMenuPathdetl.Tables.Count > 0 AndAlso dsMenuPathdetl.Tables(0).Rows.Count > 0 Then
                 With dsMenuPathdetl.Tables(0).Rows(0)
                     strPageQryStrVal = HdnPageQryStrVal.Value
-                    HdnPageQryStrVal.Value = FnChkDBNull(.Item("MId").Trim, "String") + "|"
-                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("ScrId").Trim, "String") + "|"
-                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("MenuPath").Trim, "String") + "|"
-                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("AccessRights").Trim, "String")
-                    strLnkUp = FnChkDBNull(.Item("link").Trim, "String")
-                    strMnuType = FnChkDBNull(.Item("MnuType").Trim, "String")
+                    HdnPageQryStrVal.Value = FnChkDBNull(.Item("MId"), "String") + "|"
+                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("ScrId"), "String") + "|"
+                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("MenuPath"), "String") + "|"
+                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("AccessRights"), "String")
+                    strLnkUp = FnChkDBNull(.Item("link"), "String")
+                    strMnuType = FnChkDBNull(.Item("MnuType"), "String")
                     If strMnuType = "M" Then
                         lnkOpen = strLnkUp
                     Else

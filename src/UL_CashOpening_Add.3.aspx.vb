@@ -89,7 +89,7 @@ Partial Public Class UL_CashOpening_Add
                 StrFocusScript = "<SCRIPT language='javascript'>function OnLoad(){FnAppropriate('','TTBCSHOpening');} OnLoad()</SCRIPT>"
                 RegisterStartupScript("Approp", StrFocusScript)
 
-                TTBCSHOpening.GetAcctID = CBOCyID.SelectedItem.Value.ToString()
+                TTBCSHOpening.GetAcctID = TXTAcctID.Text.ToString()
 
                 If TTBCSHOpening.ShowPending = "Y" Then
                     StrPendScript = "<SCRIPT language='javascript'>function OnLoad(){FnShowPendingDet('TTBCSHOpening');} OnLoad()</SCRIPT>"
@@ -276,16 +276,16 @@ Partial Public Class UL_CashOpening_Add
             Dim StrSavePageQryStrVal As String
             DsMenuData = New DataSet
             DsMenuData = ObjOmMgr.FnGetUpMenuDetl(FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) + Session("evUsrId") + Now.TimeOfDay.ToString, FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Session("evUsrId"), Session("evJobRole"))
-            If DsMenuData.Tables.Count > 0 Then
+            If DsMenuData.Tables.Count > 0 AndAlso DsMenuData.Tables(0).Rows.Count > 0 Then
                 With DsMenuData.Tables(0).Rows(0)
                     StrSavePageQryStrVal = HdnPageQryStrVal.Value
-                    HdnPageQryStrVal.Value = FnChkDBNull(.Item("MId").Trim, "String") + "|"
-                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("ScrId").Trim, "String") + "|"
-                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("MenuPath").Trim, "String") + "|"
-                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("AccessRights").Trim, "String")
+                    HdnPageQryStrVal.Value = FnChkDBNull(.Item("MId"), "String") + "|"
+                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("ScrId"), "String") + "|"
+                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("MenuPath"), "String") + "|"
+                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("AccessRights"), "String")
 
-                    StrMenuLink = FnChkDBNull(.Item("link").Trim, "String")
-                    Dim StrTemp As String = FnChkDBNull(.Item("MnuType").Trim, "String")
+                    StrMenuLink = FnChkDBNull(.Item("link"), "String")
+                    Dim StrTemp As String = FnChkDBNull(.Item("MnuType"), "String")
                     If StrTemp = "M" Then
                         StrUpdatedLink = StrMenuLink
                     Else
@@ -314,18 +314,18 @@ Partial Public Class UL_CashOpening_Add
             DsMenuData = New DataSet
 
             DsMenuData = ObjOmMgr.FnGetTopMenuDetl(FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) + Session("evUsrId") + Now.TimeOfDay.ToString, FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Session("evUsrId"), Session("evJobRole"))
-            If DsMenuData.Tables.Count > 0 Then
+            If DsMenuData.Tables.Count > 0 AndAlso DsMenuData.Tables(0).Rows.Count > 0 Then
                 With DsMenuData.Tables(0).Rows(0)
 
                     StrSavePageQryStrVal = HdnPageQryStrVal.Value
 
-                    HdnPageQryStrVal.Value = FnChkDBNull(.Item("MId").Trim, "String") + "|"
-                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("ScrId").Trim, "String") + "|"
-                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("MenuPath").Trim, "String") + "|"
-                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("AccessRights").Trim, "String")
+                    HdnPageQryStrVal.Value = FnChkDBNull(.Item("MId"), "String") + "|"
+                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("ScrId"), "String") + "|"
+                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("MenuPath"), "String") + "|"
+                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("AccessRights"), "String")
 
-                    StrMenuLink = FnChkDBNull(.Item("link").Trim, "String")
-                    Dim StrTemp As String = FnChkDBNull(.Item("MnuType").Trim, "String")
+                    StrMenuLink = FnChkDBNull(.Item("link"), "String")
+                    Dim StrTemp As String = FnChkDBNull(.Item("MnuType"), "String")
                     If StrTemp = "M" Then
                         StrUpdatedLink = StrMenuLink
                     Else

@@ -405,7 +405,7 @@ Partial Public Class UL_CashOpening_Add
     End Sub
 
     Private Sub ProcAsgnCaptn(ByRef xmlDoc As XmlDocument, ByVal DView As DataView)
-        Dim Name As String
+        Dim Name As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
         Try
             Dim IntCnt As Integer
 

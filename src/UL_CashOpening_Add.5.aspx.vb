@@ -172,7 +172,7 @@ Partial Public Class UL_CashOpening_Add
                         '-- "Z" Transaction Blocked Exception Msgs Goes Here
                         '-- "U" Unauthorize Checker Messages Go Here  
                     Case "C", "N", "A" 'Fill Those Type Of Messages Which Falls As Confirm
-                        blnIsBankExTypeExist = FnIsMsgTypeExist(UCase(StrRtnErrMsg), UCase("BRExceptions")) '--> Here the Catching the Msgbox settings for Bank Exception --
+                        blnIsBankExTypeExist = FnIsMsgTypeExist(StrRtnErrMsg, "BRExceptions") '--> Here the Catching the Msgbox settings for Bank Exception --
                         If blnIsBankExTypeExist Then
                             StrRtnErrMsg = FnSetTagValue(StrRtnErrMsg, "MSGVALUE", " Do You Want to Continue? ")
                             StrBtnType = "yesno" : StrDefFocus = "yes" : StrDefEvent = "no"
@@ -189,12 +189,12 @@ Partial Public Class UL_CashOpening_Add
                 'Here is the javascript,Passing the Array Of Values.
                 StrJvScript = "<SCRIPT language='javascript'>FnDispMsg('" & System.Web.HttpUtility.JavaScriptStringEncode(StrRtnErrMsg) & "','','','" & System.Web.HttpUtility.JavaScriptStringEncode(StrBtnType) & "', 'Alert',true,'" & System.Web.HttpUtility.JavaScriptStringEncode(StrDefFocus) & "','" & System.Web.HttpUtility.JavaScriptStringEncode(StrDefEvent) & "');"
 
-                If AfterTbAction = True And FnIsMsgTypeExist(UCase(StrRtnErrMsg), UCase("Process")) Then
+                If AfterTbAction = True And FnIsMsgTypeExist(StrRtnErrMsg, "Process") Then
                     If Me.ViewState("ScrType") <> Nothing Then TempStr = Me.ViewState("ScrType") Else If blnHasChildPage Then TempStr = "Y" Else TempStr = "N"
                     Me.HdnScrType.Value = Trim(TempStr)
                     StrJvScript = StrJvScript + "FnAfterTBaction('" & Trim(TempStr) & "');"
                 Else
-                    If FnIsMsgTypeExist(UCase(StrRtnErrMsg), UCase("Validations")) Then
+                    If FnIsMsgTypeExist(StrRtnErrMsg, "Validations") Then
                         Me.ToolTxt.Value = CType(Me.ViewState("PreTBAction"), String)
                         If Me.ViewState("ScrType") <> Nothing Then TempStr = Me.ViewState("ScrType") Else If blnHasChildPage Then TempStr = "Y" Else TempStr = "N"
                         Me.HdnScrType.Value = Trim(TempStr)

@@ -118,8 +118,8 @@ Partial Public Class UL_CashOpening_Add
             Dim intCount, intCnt As Integer
             Dim Pairs() As String
             Dim Pair() As String
-            ' The value is a list of "name|value" entries separated by commas. Empty entries and
-            ' empty names are skipped. An entry with no "|" has no Pair(1) and throws.
+            ' The value is a list of "name|value" entries separated by commas. Empty entries, empty
+            ' names and entries with no "|" are skipped.
             If FnRtnColValue("evOMSessionValue") <> "" Then
                 Pairs = FnSplit(FnRtnColValue("evOMSessionValue"), ",")
                 intCnt = Pairs.Length - 1
@@ -127,7 +127,7 @@ Partial Public Class UL_CashOpening_Add
                     If Pairs(intCount) <> "" Then
                         ReDim Pair(2)
                         Pair = FnSplit(Pairs(intCount), "|")
-                        If Pair(0) <> "" Then
+                        If Pair.Length > 1 And Pair(0) <> "" Then
                             Session(Pair(0)) = Pair(1)
                         End If
                     End If
@@ -237,10 +237,9 @@ Partial Public Class UL_CashOpening_Add
                 End If
                 dtTbl = Nothing
             End If
-            ' The earlier selection must still be among the returned values. FindByValue returns
-            ' Nothing otherwise, and this line throws. With no earlier selection the value is "",
-            ' which matches the "<Select>" entry.
-            ctrlName.Items.FindByValue(FnChkDBNull(strValue, "String")).Selected = True
+            ' The earlier selection is kept when it is still among the returned values. With no
+            ' earlier selection the value is "", which matches the "<Select>" entry.
+            If Not ctrlName.Items.FindByValue(FnChkDBNull(strValue, "String")) Is Nothing Then ctrlName.Items.FindByValue(FnChkDBNull(strValue, "String")).Selected = True
         Catch ex As Exception
             Throw
         End Try
@@ -368,7 +367,7 @@ Partial Public Class UL_CashOpening_Add
             dsValues = objTdll.FnXMLToDS(strFuncRetVal(1), "")
             CBOCshrID.ClearSelection()
             CBOCshrID.Items.FindByValue(dsValues.Tables(0).Rows(0).Item(0)).Selected = True
-            If Keys.Length > 1 Then
+            If Keys.Length > 2 Then
                 retVal = Keys(2)
                 ' A "C" action opens the page as "M", an empty action as "Z", and any other value
                 ' is used as given.

@@ -445,7 +445,7 @@ Namespace CASHIERS.OM
         Private Function FnReply() As String()
             Dim Body As New StringBuilder
             For Each m As String In Messages
-                Body.Append("<").Append(MessageType).Append(">").Append(m.Replace("&", "and").Replace("<", "").Replace(">", "").Replace("'", "")).Append("</").Append(MessageType).Append(">")
+                Body.Append("<").Append(MessageType).Append(">").Append(System.Security.SecurityElement.Escape(m)).Append("</").Append(MessageType).Append(">")
             Next
             Dim Status As String = If(MessageType = "Process" Or Messages.Count = 0, "-1", "1")
             Return New String() {Status, objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, "<ERRMSG>" & Body.ToString & "</ERRMSG>")}

@@ -52,7 +52,9 @@ Public Class BusinessActivityTests
         Dim site As SiteClient = Open("MAKER1", BusActUrl)
         Assert.Contains("more than zero", Message(BusinessActivity(site, Svc, "C", Receipt, "", Batch("RCP", "SB1001", "INR", 0, 0))))
         Answer(site, "OK")
-        Assert.Contains("NOSUCH does not exist", Message(BusinessActivity(site, Svc, "C", Receipt, Counts("INR", 10, 1), Batch("RCP", "NOSUCH", "INR", 10, 0))))
+        Dim Html As String = BusinessActivity(site, Svc, "C", Receipt, Counts("INR", 10, 1), Batch("RCP", "NO'SUCH&amp;CO", "INR", 10, 0))
+        Assert.Contains("NO'SUCH&amp;CO does not exist", Message(Html))
+        Assert.Contains("NO\u0027SUCH", Html)
         Answer(site, "OK")
         Assert.Contains("do not total its amount (60)", Message(BusinessActivity(site, Svc, "C", Receipt, Counts("INR", 10, 5), Batch("RCP", "SB1001", "INR", 50, 10))))
     End Sub
@@ -63,8 +65,8 @@ Public Class BusinessActivityTests
         Toolbar(site, "N")
         Dim h = Header(Receipt, "RCP", "SB1001", "INR")
         Dim Rows As String = "<NewDataSet>" & String.Join("", {"SB1001", "SB1002", "SB1002", "SB1001"}.Select(
-            Function(a, i) Batch("RCP", a, "INR", {100, 50, 30, 5}(i), 0).Replace("<NewDataSet>", "").Replace("</NewDataSet>", ""))) & "</NewDataSet>"
-        Dim Reply As XmlDocument = AddBatch(site, Svc, h, "", Rows)
+            Function(a, i) Batch("RCP", a, "INR", {0, 50, 30, 105}(i), 0).Replace("<NewDataSet>", "").Replace("</NewDataSet>", ""))) & "</NewDataSet>"
+        Dim Reply As XmlDocument = AddBatch(site, Svc, h, "", Rows.Replace("<TxnAmount>0</TxnAmount>", "<TxnAmount></TxnAmount>"))
         Dim Grid As New XmlDocument
         Grid.LoadXml(Cell(Reply, "TBLCONTROL", "OprtnDet_GrdXml"))
         Assert.Equal({"SB1001=105", "SB1002=80"}, (From r As XmlElement In Grid.SelectNodes("//ITEMDET") Select r.GetAttribute("AcctID") & "=" & r.GetAttribute("Amount")).ToArray)
@@ -77,6 +79,10 @@ Public Class BusinessActivityTests
             {"ctrlname", "BTNBOFill"}, {"eventname", "ServerClick"}, {"AllowOverride", "false"}})
         Assert.Contains("AcctID=""SB1002""", Cell(Filled, "TBLCONTROL", "BOXML"))
         Assert.Equal("-1", Filled.SelectSingleNode("R/ErrStatus").InnerText)
+        Dim NoRow As XmlDocument = Service(site, Svc, "FnCallFrmUIEvent", New Dictionary(Of String, String) From {
+            {"XMLString", Envelope(site, Header(Receipt, "RCP", "SB1002", "INR"), New Dictionary(Of String, String) From {{"OprtnDet_GrdXml", ""}, {"BOXML", ""}})},
+            {"ctrlname", "BTNBOFill"}, {"eventname", "ServerClick"}, {"AllowOverride", "false"}})
+        Assert.Equal("0", Cell(NoRow, "TBLCONTROL", "HdrCnt"))
     End Sub
 
     <Fact>

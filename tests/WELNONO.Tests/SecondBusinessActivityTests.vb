@@ -28,7 +28,7 @@ Public Class SecondBusinessActivityTests
         Dim Other As Integer = SavedId(BusinessActivity(site, Svc, "C", Receipt, Counts("INR", 10, 1), Batch("RCP", "SB1002", "INR", 10, 0)))
         Assert.Contains("rejected", Authorise("CHECKER1", BusActCanUrl, Other, "R"))
         Answer(site, "OK")
-        Assert.Contains("NOSUCH does not exist", Message(BusinessActivity(site, Svc, "C", Receipt, Counts("INR", 10, 1), Batch("RCP", "NOSUCH", "INR", 10, 0))))
+        Assert.Contains("NO'SUCH&amp;CO does not exist", Message(BusinessActivity(site, Svc, "C", Receipt, Counts("INR", 10, 1), Batch("RCP", "NO'SUCH&amp;CO", "INR", 10, 0))))
         Assert.Contains("is not open for INR", Message(BusinessActivity(Open("CHECKER1", BusActCanUrl), Svc, "F", Receipt, "", Batch("RCP", "SB1001", "INR", 10, 0))))
     End Sub
 
@@ -38,13 +38,19 @@ Public Class SecondBusinessActivityTests
         Toolbar(site, "N")
         Dim h = Header("", "RCP", "SB1001", "INR")
         h("CshrID") = "C01"
-        Dim Added As XmlDocument = AddBatch(site, Svc, h, "", Batch("RCP", "SB1001", "INR", 25, 0))
-        Dim Grid As String = Cell(Added, "TBLCONTROL", "OprtnDet_GrdXml")
-        Assert.Contains("Amount=""25""", Grid)
+        Dim Rows As String = "<NewDataSet>" & String.Join("", {"SB1002", "SB1001", "SB1002", "SB1001"}.Select(
+            Function(a, i) Batch("RCP", a, "INR", {0, 15, 5, 10}(i), 0).Replace("<NewDataSet>", "").Replace("</NewDataSet>", ""))) & "</NewDataSet>"
+        Dim Grid As String = Cell(AddBatch(site, Svc, h, "", Rows.Replace("<TxnAmount>0</TxnAmount>", "<TxnAmount></TxnAmount>")), "TBLCONTROL", "OprtnDet_GrdXml")
+        Assert.Contains("AcctID=""SB1002"" Amount=""5""", Grid)
+        Assert.Contains("AcctID=""SB1001"" Amount=""25""", Grid)
         Dim Filled As XmlDocument = Service(site, Svc, "FnCallFrmUIEvent", New Dictionary(Of String, String) From {
             {"XMLString", Envelope(site, h, New Dictionary(Of String, String) From {{"OprtnDet_GrdXml", Grid}, {"OprtnDet_GetRecNo", "1"}, {"BOXML", ""}})},
             {"ctrlname", "BTNBOFill"}, {"eventname", "ServerClick"}, {"AllowOverride", "false"}})
         Assert.Contains("AcctID=""SB1001""", Cell(Filled, "TBLCONTROL", "BOXML"))
+        Dim NoRow As XmlDocument = Service(site, Svc, "FnCallFrmUIEvent", New Dictionary(Of String, String) From {
+            {"XMLString", Envelope(site, h, New Dictionary(Of String, String) From {{"OprtnDet_GrdXml", ""}, {"BOXML", ""}})},
+            {"ctrlname", "BTNBOFill"}, {"eventname", "ServerClick"}, {"AllowOverride", "false"}})
+        Assert.Equal("0", Cell(NoRow, "TBLCONTROL", "HdrCnt"))
 
         h("CVType") = Receipt
         Dim Form = Function(Tag As String, Ctl As Dictionary(Of String, String)) New Dictionary(Of String, String) From {
