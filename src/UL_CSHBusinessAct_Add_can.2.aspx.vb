@@ -1,4 +1,0 @@
-Partial Public Class UL_CSHBusinessAct_Add_can
-    Inherits System.Web.UI.Page
-
-End Class
