@@ -278,15 +278,15 @@ Partial Public Class UL_CashOpening_Add
     Private Sub ProcMainPgOpenAction()
         Try
 
-            Dim strOprnTag As Object  '@ Holds the String For Operation Tag
+            Dim strRetVal As Object
             Dim strPrntOprPg As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1) '@ Holds Parent Page Operation Tag, Parent Launch Tag
             Dim strCurPg As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) '@ Holds Current Page Operation Tag, Parent Launch Tag
             Dim strMnuPath As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
             Dim strACR As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 4) '@ Holds the Access Control Right
 
-            strOprnTag = FnRetValues() '@ finction to retrieve the active column values
+            strRetVal = FnRetValues() '@ finction to retrieve the active column values
 
-            If strOprnTag <> "-1" Then
+            If strRetVal <> "-1" Then
                 FnShowMsgPage(ToolTxt.Value.Trim, False)
                 ViewState("DoLdCMenu") = "N"
                 Return
@@ -405,21 +405,21 @@ Partial Public Class UL_CashOpening_Add
     End Sub
 
     Private Sub ProcAsgnCaptn(ByRef xmlDoc As XmlDocument, ByVal DView As DataView)
-        Dim Name As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
+        Dim strPrntOprPg As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
         Try
             Dim IntCnt As Integer
 
             For IntCnt = 0 To DView.Count - 1
                 Dim FetStr As String
 
-                FetStr = "DETAIL/Table[PageCtlName='" & Mid(DView.Item(IntCnt).Item("Name"), Name.Length + 2) & "']/PageCtlName" '@ To get the Column Node of Name
-                Dim objNodLst As XmlNode
-                Dim objNodMain As XmlNodeList
-                objNodLst = xmlDoc.SelectSingleNode(FetStr)
-                If Not IsNothing(objNodLst) Then
-                    objNodMain = objNodLst.ParentNode.SelectNodes("PageCtlCaption") 'For Getting the Sibling of the Name Node
-                    If objNodMain.Count > 0 Then
-                        objNodMain.Item(0).InnerText = DView.Item(IntCnt).Item("Value")           '@ Assign Caption to Table Column Name 
+                FetStr = "DETAIL/Table[PageCtlName='" & Mid(DView.Item(IntCnt).Item("Name"), strPrntOprPg.Length + 2) & "']/PageCtlName" '@ To get the Column Node of Name
+                Dim objNodName As XmlNode
+                Dim objNodCaptnLst As XmlNodeList
+                objNodName = xmlDoc.SelectSingleNode(FetStr)
+                If Not IsNothing(objNodName) Then
+                    objNodCaptnLst = objNodName.ParentNode.SelectNodes("PageCtlCaption") 'For Getting the Sibling of the Name Node
+                    If objNodCaptnLst.Count > 0 Then
+                        objNodCaptnLst.Item(0).InnerText = DView.Item(IntCnt).Item("Value")           '@ Assign Caption to Table Column Name 
                     End If
                 End If
             Next

@@ -117,7 +117,7 @@ Partial Public Class UL_CashOpening_Add
             End If
             With dsFlds.Tables("TBLCONTROL").Rows(0)
                 .Item("ChkForIDH") = FnRtnBlnValue(CHKChkForIDH)
-                .Item("CshrID") = HDNCshrID.Value.ToString()
+                .Item("CshrID") = HDNCshrID.Value
                 .Item("CSHDenmDetl_DenomXml") = DENCSHDenmDetl.SetDenomXml
                 .Item("CSHDenmDetl_DenomTot") = DENCSHDenmDetl.SetDenomTot
                 .Item("CSHDenmDetl_DenomResult") = DENCSHDenmDetl.GetResult
@@ -133,11 +133,11 @@ Partial Public Class UL_CashOpening_Add
                 .Item("BusnColumns") = TTBCSHOpening.BusnColumns
                 .Item("BusnHdnColumns") = TTBCSHOpening.BusnHdnColumns
                 .Item("GetGridRowsCnt") = TTBCSHOpening.GetGridRowsCnt
-                .Item("OprtnName") = HDNOprtnName.Value.ToString()
-                .Item("OprBrID") = HDNOprBrID.Value.ToString()
-                .Item("Login") = HDNLogin.Value.ToString()
-                .Item("TxnSrc") = HDNTxnSrc.Value.ToString()
-                .Item("IsDenmReq") = HdnIsDenmReq.Value.ToString()
+                .Item("OprtnName") = HDNOprtnName.Value
+                .Item("OprBrID") = HDNOprBrID.Value
+                .Item("Login") = HDNLogin.Value
+                .Item("TxnSrc") = HDNTxnSrc.Value
+                .Item("IsDenmReq") = HdnIsDenmReq.Value
             End With
 
             If dsFlds.Tables("CSH_tInstLdgrHdr").Rows.Count <= 0 Then
@@ -146,23 +146,23 @@ Partial Public Class UL_CashOpening_Add
             End If
 
             With dsFlds.Tables("CSH_tInstLdgrHdr").Rows(0)
-                .Item("CshrID") = CBOCshrID.SelectedItem.Value.ToString()
-                .Item("BusnDt") = LBLBusnDt.Text.ToString()
-                .Item("CyID") = CBOCyID.SelectedItem.Value.ToString()
+                .Item("CshrID") = CBOCshrID.SelectedItem.Value
+                .Item("BusnDt") = LBLBusnDt.Text
+                .Item("CyID") = CBOCyID.SelectedItem.Value
                 ' The value comes from NumericValue, not Text, so the column stays a number.
                 ' FnRetriveFromDs converts it back to text for the control.
                 .Item("InsGrpID") = TTNInsGrpID.NumericValue
-                .Item("BrID") = LBLBrID.Text.ToString()
-                .Item("AcctID") = CType(TXTAcctID, System.Web.UI.WebControls.TextBox).Text.ToString()
-                .Item("OprID") = HDNOprID.Value.ToString()
-                .Item("PrdID") = HDNPrdID.Value.ToString()
+                .Item("BrID") = LBLBrID.Text
+                .Item("AcctID") = TXTAcctID.Text
+                .Item("OprID") = HDNOprID.Value
+                .Item("PrdID") = HDNPrdID.Value
             End With
             If dsFlds.Tables("TBLCONTROLDEF").Rows.Count <= 0 Then
                 rowCurrent = dsFlds.Tables("TBLCONTROLDEF").NewRow()
                 dsFlds.Tables("TBLCONTROLDEF").Rows.Add(rowCurrent)
             End If
             With dsFlds.Tables("TBLCONTROLDEF").Rows(0)
-                .Item("HDU_PK_ID") = HDN_HDU_PK_ID.Value.ToString()
+                .Item("HDU_PK_ID") = HDN_HDU_PK_ID.Value
             End With
             ' TBLOMTASK gets its row here but none of its fields are copied from the page.
             ' ProcClearOMTaskDS resets it on every save.
@@ -238,9 +238,9 @@ Partial Public Class UL_CashOpening_Add
                 ' line throws.
                 CBOCyID.Items.FindByValue(FnChkDBNull(.Item("CyID"), "String")).Selected = True
                 ' The Double column is written back into the text box as text.
-                CType(TTNInsGrpID, System.Web.UI.WebControls.TextBox).Text = (FnChkDBNull(.Item("InsGrpID"), "Double"))
+                TTNInsGrpID.Text = (FnChkDBNull(.Item("InsGrpID"), "Double"))
                 LBLBrID.Text = (FnChkDBNull(.Item("BrID"), "String"))
-                CType(TXTAcctID, System.Web.UI.WebControls.TextBox).Text = (FnChkDBNull(.Item("AcctID"), "String"))
+                TXTAcctID.Text = (FnChkDBNull(.Item("AcctID"), "String"))
                 HDNOprID.Value = (FnChkDBNull(.Item("OprID"), "String"))
                 HDNPrdID.Value = (FnChkDBNull(.Item("PrdID"), "String"))
             End With
@@ -298,7 +298,7 @@ Partial Public Class UL_CashOpening_Add
         Try
             FnSetBlnValue(CHKChkForIDH, False)
             CBOCshrID.ClearSelection()
-            CType(TTNInsGrpID, System.Web.UI.WebControls.TextBox).Text = ""
+            TTNInsGrpID.Text = ""
         Catch Ex As Exception
             Throw
         End Try
@@ -308,11 +308,11 @@ Partial Public Class UL_CashOpening_Add
             ' Both branches apply the same rule: focus moves to TXTAcctID only while it is
             ' enabled.
             If IsChildPage Then
-                If CType(TXTAcctID, System.Web.UI.WebControls.WebControl).Enabled Then
+                If TXTAcctID.Enabled Then
                     SetFocus("TXTAcctID")
                 End If
             Else
-                If CType(TXTAcctID, System.Web.UI.WebControls.WebControl).Enabled Then
+                If TXTAcctID.Enabled Then
                     SetFocus("TXTAcctID")
                 End If
             End If
@@ -337,7 +337,7 @@ Partial Public Class UL_CashOpening_Add
     Function FnEnableCtls(ByVal Enabled As Boolean)
         Try
             LBLBrID.Enabled = Enabled
-            CType(TXTAcctID, System.Web.UI.WebControls.WebControl).Enabled = Enabled
+            TXTAcctID.Enabled = Enabled
             DENCSHDenmDetl.Enabled = Enabled
             TTBCSHOpening.Enabled = Enabled
             ' In modes "U", "H" and "V" the grid stays editable even when the rest of the non-key
@@ -381,7 +381,7 @@ Partial Public Class UL_CashOpening_Add
             CBOCshrID.Enabled = Enabled
             LBLBusnDt.Enabled = Enabled
             CBOCyID.Enabled = Enabled
-            CType(TTNInsGrpID, System.Web.UI.WebControls.WebControl).Enabled = Enabled
+            TTNInsGrpID.Enabled = Enabled
         Catch Ex As Exception
             Throw
 
@@ -572,13 +572,13 @@ Partial Public Class UL_CashOpening_Add
     Function FnLoadBsnsOptns()
         Try
             With TTBCSHOpening
-                .Currency = CBOCyID.SelectedItem.Value.ToString()
-                .Operation = HDNOprID.Value.ToString()
-                .GetAcctID = CType(TXTAcctID, System.Web.UI.WebControls.TextBox).Text.ToString()
-                .GetPrdID = HDNPrdID.Value.ToString()
+                .Currency = CBOCyID.SelectedItem.Value
+                .Operation = HDNOprID.Value
+                .GetAcctID = TXTAcctID.Text
+                .GetPrdID = HDNPrdID.Value
                 ' BrID comes from the page label, while GetOprBrID below comes from the session
                 ' value evBrID. The two are set separately.
-                .BrID = LBLBrID.Text.ToString()
+                .BrID = LBLBrID.Text
                 .GetBusnsDt = Session("evBusnsDt")
                 .GetOprBrID = Session("evBrID")
                 ' Position 1 of HdnPageQryStrVal supplies the menu ID and position 2 the screen

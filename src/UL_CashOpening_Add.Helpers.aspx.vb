@@ -30,7 +30,6 @@ Partial Public Class UL_CashOpening_Add
             Dim CollScrDtl As Collection
 
             StrSrchVal = Request.Form("txtGetIt").ToUpper
-            CollScrDtl = New Collection
             CollScrDtl = objUIFunctions.FnGetItCommon(StrSrchVal, FnRetPageHdnVal(Me.HdnPageQryStrVal.Value, 2), Session("evUsrId"), Session("evJobRole")) 'This Function Fetch The Values Of Screens With One Only (Mnu_Id,ScreenId, ScrType, KeyFields, Path, AccessRights)
             If IsNothing(CollScrDtl) Then
                 Me.SetFocus("txtGetIt")
@@ -80,11 +79,11 @@ Partial Public Class UL_CashOpening_Add
             BkpCntr = UBound(ColnEntVar)
             For Cntr = 0 To BkpCntr
                 If ColnEntVar(Cntr)("NAME") = ItemName Then
-                    Dim ValueColl
-                    ValueColl = ColnEntVar(Cntr)("INNERTEXT")
+                    Dim OldValue
+                    OldValue = ColnEntVar(Cntr)("INNERTEXT")
                     ColnEntVar(Cntr).Remove("INNERTEXT")
                     If Append = True Then
-                        ColnEntVar(Cntr).Add(ValueColl + ItemValue, "INNERTEXT")
+                        ColnEntVar(Cntr).Add(OldValue + ItemValue, "INNERTEXT")
                     Else
                         ColnEntVar(Cntr).Add(ItemValue, "INNERTEXT")
                     End If
@@ -118,11 +117,9 @@ Partial Public Class UL_CashOpening_Add
         Try
             Dim objXmlDocument As New XmlDocument
             Dim objFieldsElement As XmlNode
-            Dim FieldsNodeLst As Integer
             objXmlDocument.LoadXml(StrXML)
             objFieldsElement = objXmlDocument.SelectSingleNode("ERRMSG")
-            FieldsNodeLst = objFieldsElement.SelectNodes(MsgType).Count
-            If FieldsNodeLst > 0 Then Return True
+            If objFieldsElement.SelectNodes(MsgType).Count > 0 Then Return True
         Catch Ex As Exception
             Throw
         End Try
@@ -150,7 +147,7 @@ Partial Public Class UL_CashOpening_Add
             Dim StrDefEvent As String  'Can Be Yes Or No
             Dim StrBtnType As String '-- Can be YesNo, YesNoCancel, and Ok.
             Dim StrDefFocus As String '-- Can Be Yes,No,Ok
-            Dim TempStr As String
+            Dim StrScrType As String
             Dim blnIsBankExTypeExist As Boolean
             Dim objXmlDocument As New XmlDocument
             objXmlDocument.LoadXml(StrRtnErrMsg)
@@ -190,15 +187,15 @@ Partial Public Class UL_CashOpening_Add
                 StrJvScript = "<SCRIPT language='javascript'>FnDispMsg('" & System.Web.HttpUtility.JavaScriptStringEncode(StrRtnErrMsg) & "','','','" & System.Web.HttpUtility.JavaScriptStringEncode(StrBtnType) & "', 'Alert',true,'" & System.Web.HttpUtility.JavaScriptStringEncode(StrDefFocus) & "','" & System.Web.HttpUtility.JavaScriptStringEncode(StrDefEvent) & "');"
 
                 If AfterTbAction = True And FnIsMsgTypeExist(StrRtnErrMsg, "Process") Then
-                    If Me.ViewState("ScrType") <> Nothing Then TempStr = Me.ViewState("ScrType") Else If blnHasChildPage Then TempStr = "Y" Else TempStr = "N"
-                    Me.HdnScrType.Value = Trim(TempStr)
-                    StrJvScript = StrJvScript + "FnAfterTBaction('" & Trim(TempStr) & "');"
+                    If Me.ViewState("ScrType") <> Nothing Then StrScrType = Me.ViewState("ScrType") Else If blnHasChildPage Then StrScrType = "Y" Else StrScrType = "N"
+                    Me.HdnScrType.Value = Trim(StrScrType)
+                    StrJvScript = StrJvScript + "FnAfterTBaction('" & Trim(StrScrType) & "');"
                 Else
                     If FnIsMsgTypeExist(StrRtnErrMsg, "Validations") Then
                         Me.ToolTxt.Value = CType(Me.ViewState("PreTBAction"), String)
-                        If Me.ViewState("ScrType") <> Nothing Then TempStr = Me.ViewState("ScrType") Else If blnHasChildPage Then TempStr = "Y" Else TempStr = "N"
-                        Me.HdnScrType.Value = Trim(TempStr)
-                        StrJvScript = StrJvScript + "objTB.Build('" & Trim(TempStr) & "');objTB.fnChangeTBBtn('" & Trim(TempStr) & "');"
+                        If Me.ViewState("ScrType") <> Nothing Then StrScrType = Me.ViewState("ScrType") Else If blnHasChildPage Then StrScrType = "Y" Else StrScrType = "N"
+                        Me.HdnScrType.Value = Trim(StrScrType)
+                        StrJvScript = StrJvScript + "objTB.Build('" & Trim(StrScrType) & "');objTB.fnChangeTBBtn('" & Trim(StrScrType) & "');"
                     End If
 
                 End If
@@ -241,20 +238,18 @@ Partial Public Class UL_CashOpening_Add
 #Region "   Common Functions    "
     Private Function FnRetPageHdnVal(ByVal Value As String, ByVal ForMenuOrScreenOrPathOrRights As Integer) As String
         Try
-            Dim Str(4) As String
-            Str = Split(Value, "|")
-            If Str.Length >= ForMenuOrScreenOrPathOrRights Then FnRetPageHdnVal = Str(ForMenuOrScreenOrPathOrRights - 1) Else FnRetPageHdnVal = ""
+            Dim StrVals() As String
+            StrVals = Split(Value, "|")
+            If StrVals.Length >= ForMenuOrScreenOrPathOrRights Then FnRetPageHdnVal = StrVals(ForMenuOrScreenOrPathOrRights - 1) Else FnRetPageHdnVal = ""
         Catch Ex As Exception
             Throw
         End Try
     End Function
     Private Function FnGetUnAuthorizedId(ByVal ScrId As String, ByVal KeyFields As String)
         Try
-            Dim objStrSep(2) As String
             Dim StrUnqId As String
             StrUnqId = Session("UNQID")
-            objStrSep = objUIFunctions.FnGetUnAuthorizedId(StrUnqId, ScrId, KeyFields)
-            Return objStrSep
+            Return objUIFunctions.FnGetUnAuthorizedId(StrUnqId, ScrId, KeyFields)
         Catch Ex As Exception
             Throw
         End Try

@@ -23,16 +23,16 @@ Partial Public Class UL_CashOpening_Add
 	'* Output     : Html based UI
 	'********************************************************************************'
 	Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
-		Dim strNoTimeOutMinutes, strNoTOScrpt As String
-		Dim StrMenulevels(), StrLogout As String
+		Dim strNoTimeOutMillisecs, strNoTOScrpt As String
+		Dim StrMnuValidRes(), StrLogout As String
 		Dim xDoc As XmlDocument
 		Try
 
 			' Session.Timeout is in minutes and setTimeout takes milliseconds, so 20 minutes gives
 			' 20 * 60 * 1000 = 1200000. The client timer starts from this response, so each
 			' request restarts the countdown.
-			strNoTimeOutMinutes = Session.Timeout * 60 * 1000
-			strNoTOScrpt = "<script language=javascript> window.setTimeout('FnSessionEnded()'," & strNoTimeOutMinutes & ")</script>"
+			strNoTimeOutMillisecs = Session.Timeout * 60 * 1000
+			strNoTOScrpt = "<script language=javascript> window.setTimeout('FnSessionEnded()'," & strNoTimeOutMillisecs & ")</script>"
 			RegisterStartupScript("SessionExp", strNoTOScrpt)
 
 			'Checking the user session. If the session expired then it will return to login page.
@@ -56,18 +56,18 @@ Partial Public Class UL_CashOpening_Add
 
 			'objSecurity is an object of class ClsSecurity used to check the current user got security access for
 			'For the specifict screen. If not, mesage will be displayed.
-			StrMenulevels = objSecurity.FuncisMnuValid(Session("UNQID"), Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(Now.Date, Global_asax.DateFormat) & "  " & Now.TimeOfDay.ToString, Session("evBrId"), Session("evJobRole"), StrErrMsg)
-			' "-1" means the menu is allowed. Otherwise the message in StrMenulevels(1) is shown
+			StrMnuValidRes = objSecurity.FuncisMnuValid(Session("UNQID"), Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(Now.Date, Global_asax.DateFormat) & "  " & Now.TimeOfDay.ToString, Session("evBrId"), Session("evJobRole"), StrErrMsg)
+			' "-1" means the menu is allowed. Otherwise the message in StrMnuValidRes(1) is shown
 			' once and IsFromPostBack is set, so the next load with the flag already "True" goes
 			' straight to ProcBtnUp without showing the message again.
-			If StrMenulevels(0) <> "-1" Then
+			If StrMnuValidRes(0) <> "-1" Then
 				If ViewState("IsFromPostBack") = "True" Then
 					ProcBtnUp()
 					Exit Sub
 				Else
 					ViewState("IsFromPostBack") = "True"
 				End If
-				StrRtnErrMsg = StrMenulevels(1)
+				StrRtnErrMsg = StrMnuValidRes(1)
 				FnShowMsgPage("PB", False)
 				Exit Sub
 			End If
@@ -171,10 +171,10 @@ Partial Public Class UL_CashOpening_Add
 						If ToolTxt.Value = "Z" Or ToolTxt.Value = "" Then ProcCancelAction()
 					End If
 
-					Dim Str As Object = FnPageInitFuncs()
+					Dim StrRetVal As Object = FnPageInitFuncs()
 					' Any value other than "-1" shows a message and leaves early. That also skips
 					' FnRetriveFromDs and the storage writes at the end of this method.
-					If Str <> "-1" Then
+					If StrRetVal <> "-1" Then
 						ViewState("IsFromPostBack") = "True"
 						FnShowMsgPage(Left(FnRtnColValue("evOprtnTag"), 1), False)
 						Exit Sub
@@ -310,9 +310,7 @@ Partial Public Class UL_CashOpening_Add
 				' The value is registered as it stands, so it must already be complete script
 				' markup.
 				If FnRtnColValue("evOMSplValue") <> "" Then
-					Dim StrUIFn As String
-					StrUIFn = FnRtnColValue("evOMSplValue")
-					RegisterStartupScript("btnHidden", StrUIFn)
+					RegisterStartupScript("btnHidden", FnRtnColValue("evOMSplValue"))
 				End If
 			End If
 		Catch ex As Exception

@@ -81,15 +81,13 @@ Partial Public Class UL_CashOpening_Add
                 FnAssgnSessValFrmOM()
 
                 If FnRtnColValue("evOMSplValue") <> "" Then
-                    Dim StrSplScript As String
-                    StrSplScript = FnRtnColValue("evOMSplValue")
-                    RegisterStartupScript("CBOCyID", StrSplScript)
+                    RegisterStartupScript("CBOCyID", FnRtnColValue("evOMSplValue"))
                 End If
 
                 StrFocusScript = "<SCRIPT language='javascript'>function OnLoad(){FnAppropriate('','TTBCSHOpening');} OnLoad()</SCRIPT>"
                 RegisterStartupScript("Approp", StrFocusScript)
 
-                TTBCSHOpening.GetAcctID = TXTAcctID.Text.ToString()
+                TTBCSHOpening.GetAcctID = TXTAcctID.Text
 
                 If TTBCSHOpening.ShowPending = "Y" Then
                     StrPendScript = "<SCRIPT language='javascript'>function OnLoad(){FnShowPendingDet('TTBCSHOpening');} OnLoad()</SCRIPT>"
@@ -132,14 +130,12 @@ Partial Public Class UL_CashOpening_Add
                 FnAssgnSessValFrmOM()
 
                 If FnRtnColValue("evOMSplValue") <> "" Then
-                    Dim StrSplScript As String
-                    StrSplScript = FnRtnColValue("evOMSplValue")
-                    RegisterStartupScript("TXTAcctID", StrSplScript)
+                    RegisterStartupScript("TXTAcctID", FnRtnColValue("evOMSplValue"))
                 End If
 
                 StrFocusScript = "<SCRIPT language='javascript'>function OnLoad(){FnAppropriate('','TTBCSHOpening');} OnLoad()</SCRIPT>"
                 RegisterStartupScript("Approp", StrFocusScript)
-                TTBCSHOpening.GetAcctID = TXTAcctID.Text.ToString()
+                TTBCSHOpening.GetAcctID = TXTAcctID.Text
                 If TTBCSHOpening.ShowPending = "Y" Then
                     StrPendScript = "<SCRIPT language='javascript'>function OnLoad(){FnShowPendingDet('TTBCSHOpening');} OnLoad()</SCRIPT>"
                     RegisterStartupScript("Pending", StrPendScript)
@@ -274,7 +270,6 @@ Partial Public Class UL_CashOpening_Add
             Dim StrMenuLink As String
             Dim StrUpdatedLink As String
             Dim StrSavePageQryStrVal As String
-            DsMenuData = New DataSet
             DsMenuData = ObjOmMgr.FnGetUpMenuDetl(FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) + Session("evUsrId") + Now.TimeOfDay.ToString, FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Session("evUsrId"), Session("evJobRole"))
             If DsMenuData.Tables.Count > 0 AndAlso DsMenuData.Tables(0).Rows.Count > 0 Then
                 With DsMenuData.Tables(0).Rows(0)
@@ -285,8 +280,7 @@ Partial Public Class UL_CashOpening_Add
                     HdnPageQryStrVal.Value += FnChkDBNull(.Item("AccessRights"), "String")
 
                     StrMenuLink = FnChkDBNull(.Item("link"), "String")
-                    Dim StrTemp As String = FnChkDBNull(.Item("MnuType"), "String")
-                    If StrTemp = "M" Then
+                    If FnChkDBNull(.Item("MnuType"), "String") = "M" Then
                         StrUpdatedLink = StrMenuLink
                     Else
                         StrUpdatedLink = StrMenuLink & "?ACR=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 4) & "&MID=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 1) & "&SCR=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) & "&MPT=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
@@ -311,7 +305,6 @@ Partial Public Class UL_CashOpening_Add
             Dim StrSavePageQryStrVal As String
 
 
-            DsMenuData = New DataSet
 
             DsMenuData = ObjOmMgr.FnGetTopMenuDetl(FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) + Session("evUsrId") + Now.TimeOfDay.ToString, FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Session("evUsrId"), Session("evJobRole"))
             If DsMenuData.Tables.Count > 0 AndAlso DsMenuData.Tables(0).Rows.Count > 0 Then
@@ -325,8 +318,7 @@ Partial Public Class UL_CashOpening_Add
                     HdnPageQryStrVal.Value += FnChkDBNull(.Item("AccessRights"), "String")
 
                     StrMenuLink = FnChkDBNull(.Item("link"), "String")
-                    Dim StrTemp As String = FnChkDBNull(.Item("MnuType"), "String")
-                    If StrTemp = "M" Then
+                    If FnChkDBNull(.Item("MnuType"), "String") = "M" Then
                         StrUpdatedLink = StrMenuLink
                     Else
                         StrUpdatedLink = StrMenuLink & "?ACR=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 4) & "&MID=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 1) & "&SCR=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) & "&MPT=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)

@@ -41,16 +41,16 @@ Partial Public Class UL_CashOpening_Add
             ' pending details are shown.
             Page.RegisterStartupScript("Approp", ScrptStr)
 
-            TTBCSHOpening.GetAcctID = CType(TXTAcctID, TextBox).Text.ToString
+            TTBCSHOpening.GetAcctID = TXTAcctID.Text
             If TTBCSHOpening.ShowPending = "Y" Then
                 ScrptStr = "<SCRIPT language='javascript'>function OnLoad(){FnShowPendingDet('TTBCSHOpening');} OnLoad()</SCRIPT>"
                 Page.RegisterStartupScript("Pending", ScrptStr)
             End If
 
             With TTBCSHOpening
-                .GetAcctID = CType(TXTAcctID, TextBox).Text.ToString
-                .GetPrdID = HDNPrdID.Value.ToString
-                .BrID = LBLBrID.Text.ToString
+                .GetAcctID = TXTAcctID.Text
+                .GetPrdID = HDNPrdID.Value
+                .BrID = LBLBrID.Text
             End With
         Catch ex As Exception
             Throw
@@ -75,7 +75,7 @@ Partial Public Class UL_CashOpening_Add
             ' ArrRtn(0) is what this method returns; ArrRtn(1) is the reply XML that refreshes
             ' ColnEntVar and dsFlds.
             ArrRtn = objOMan.FnSetToDB(objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg), blnAllowOverride)
-            objXmlMsg.FuncGetXMLString(CStr(ArrRtn(1)), ColnEntVar, dsFlds, StrRtnErrMsg, StrDetXmlSchema)
+            objXmlMsg.FuncGetXMLString(ArrRtn(1), ColnEntVar, dsFlds, StrRtnErrMsg, StrDetXmlSchema)
             FnExecuteValues = ArrRtn(0)
             ' This must stay after FuncGetXMLString, because the task names come from the values
             ' the business layer returned.
@@ -91,7 +91,7 @@ Partial Public Class UL_CashOpening_Add
 
             Dim ArrRtn() As String
             ArrRtn = objOMan.FnCallFrmUIEvent(objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg), CtlName, EventName)
-            objXmlMsg.FuncGetXMLString(CStr(ArrRtn(1)), ColnEntVar, dsFlds, StrRtnErrMsg, StrDetXmlSchema)
+            objXmlMsg.FuncGetXMLString(ArrRtn(1), ColnEntVar, dsFlds, StrRtnErrMsg, StrDetXmlSchema)
             FnUIEventRtnFuncs = ArrRtn(0)
             FnExecuteTask()
         Catch ex As Exception
@@ -107,7 +107,7 @@ Partial Public Class UL_CashOpening_Add
             FnChangeColValues("evDateTime", Format(Now.Date, Global_asax.DateFormat) & "  " & Now.TimeOfDay.ToString, False)
             Dim ArrRtn() As String
             ArrRtn = objOMan.FnInitPage(objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg))
-            objXmlMsg.FuncGetXMLString(CStr(ArrRtn(1)), ColnEntVar, dsFlds, StrRtnErrMsg, StrDetXmlSchema)
+            objXmlMsg.FuncGetXMLString(ArrRtn(1), ColnEntVar, dsFlds, StrRtnErrMsg, StrDetXmlSchema)
             FnPageInitFuncs = ArrRtn(0)
             FnExecuteTask()
         Catch ex As Exception

@@ -14,9 +14,9 @@ Partial Class UL_CashOpening_Add
 
             'Page Variables Decleration
             Dim strRedirectPgMnId As String
-            Dim strRedirectFileName As String
-            Dim strRedirectPgTy As String
-            Dim strRedirectAction As String
+            Dim strRedirectScrId As String
+            Dim strRedirectMnuPath As String
+            Dim strRedirectACR As String
 
             ' Keeps only the last character of the operation tag as it was before this action
             ' changed it. Execute ("E") uses it to put the tag back afterwards.
@@ -25,9 +25,9 @@ Partial Class UL_CashOpening_Add
             ' Hidden-field positions 1 to 4 become the MID, SCR, MPT and ACR query values of the
             ' add-page redirect. Position 1 is also the page id written to the audit trail.
             strRedirectPgMnId = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
-            strRedirectFileName = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
-            strRedirectPgTy = FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
-            strRedirectAction = FnRetPageHdnVal(HdnPageQryStrVal.Value, 4)
+            strRedirectScrId = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
+            strRedirectMnuPath = FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
+            strRedirectACR = FnRetPageHdnVal(HdnPageQryStrVal.Value, 4)
 
 
             Select Case Action
@@ -46,7 +46,7 @@ Partial Class UL_CashOpening_Add
                         ' action code. It tells the reopened add page which action was requested.
                         ' Session.Add overwrites any earlier value under the same key, so only the
                         ' latest action is kept.
-                        Session.Add(strRedirectFileName & "CALLED", "F")
+                        Session.Add(strRedirectScrId & "CALLED", "F")
                         ' The tag is set before the state is stored, so the saved state already
                         ' carries the new action.
                         FnChangeColValues("evOprtnTag", Action)
@@ -57,9 +57,9 @@ Partial Class UL_CashOpening_Add
                             ' raised and execution continues. It falls through to the final save
                             ' after the Select, so the state is stored a second time. CHILD=YES
                             ' carries child-page mode onto the reopened page.
-                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectAction & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectFileName & "&MPT=" & strRedirectPgTy & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectACR & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectScrId & "&MPT=" & strRedirectMnuPath & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectAction & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectFileName & "&MPT=" & strRedirectPgTy, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectACR & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectScrId & "&MPT=" & strRedirectMnuPath, False)
                         End If
                     Else
                         ' Draft and Confirm are the only in-place actions that pass True as the
@@ -85,14 +85,14 @@ Partial Class UL_CashOpening_Add
 
                     ' ''Add Data To Storage
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(strRedirectFileName & "CALLED", "D")
+                        Session.Add(strRedirectScrId & "CALLED", "D")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage = True Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectAction & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectFileName & "&MPT=" & strRedirectPgTy & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectACR & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectScrId & "&MPT=" & strRedirectMnuPath & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectAction & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectFileName & "&MPT=" & strRedirectPgTy, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectACR & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectScrId & "&MPT=" & strRedirectMnuPath, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action)
@@ -107,14 +107,14 @@ Partial Class UL_CashOpening_Add
 
                     ' ''Add Data To Storage
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(strRedirectFileName & "CALLED", "N")
+                        Session.Add(strRedirectScrId & "CALLED", "N")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage = True Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectAction & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectFileName & "&MPT=" & strRedirectPgTy & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectACR & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectScrId & "&MPT=" & strRedirectMnuPath & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectAction & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectFileName & "&MPT=" & strRedirectPgTy, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectACR & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectScrId & "&MPT=" & strRedirectMnuPath, False)
                         End If
 
                     Else
@@ -129,14 +129,14 @@ Partial Class UL_CashOpening_Add
 
                     ' ''Add Data To Storage
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(strRedirectFileName & "CALLED", "M")
+                        Session.Add(strRedirectScrId & "CALLED", "M")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage = True Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectAction & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectFileName & "&MPT=" & strRedirectPgTy & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectACR & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectScrId & "&MPT=" & strRedirectMnuPath & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectAction & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectFileName & "&MPT=" & strRedirectPgTy, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectACR & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectScrId & "&MPT=" & strRedirectMnuPath, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action)
@@ -153,14 +153,14 @@ Partial Class UL_CashOpening_Add
                     ' ''Add Data To Storage
 
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(strRedirectFileName & "CALLED", "Z")
+                        Session.Add(strRedirectScrId & "CALLED", "Z")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         ' The check is the reverse of the other actions: only a non-child page
                         ' redirects here.
                         If IsChildPage = False Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectAction & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectFileName & "&MPT=" & strRedirectPgTy, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectACR & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectScrId & "&MPT=" & strRedirectMnuPath, False)
                             ' Leaving here skips the final save. The state was already stored just
                             ' above.
                             Exit Function
@@ -188,14 +188,14 @@ Partial Class UL_CashOpening_Add
 
                     ' ''Add Data To Storage
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(strRedirectFileName & "CALLED", "C")
+                        Session.Add(strRedirectScrId & "CALLED", "C")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage = True Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectAction & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectFileName & "&MPT=" & strRedirectPgTy & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectACR & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectScrId & "&MPT=" & strRedirectMnuPath & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectAction & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectFileName & "&MPT=" & strRedirectPgTy, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectACR & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectScrId & "&MPT=" & strRedirectMnuPath, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action, True)
@@ -209,15 +209,15 @@ Partial Class UL_CashOpening_Add
 
                     ' ''Add Data To Storage
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(strRedirectFileName & "CALLED", "A")
+                        Session.Add(strRedirectScrId & "CALLED", "A")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
 
                         If IsChildPage = True Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectAction & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectFileName & "&MPT=" & strRedirectPgTy & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectACR & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectScrId & "&MPT=" & strRedirectMnuPath & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectAction & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectFileName & "&MPT=" & strRedirectPgTy, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectACR & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectScrId & "&MPT=" & strRedirectMnuPath, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action)
@@ -231,15 +231,15 @@ Partial Class UL_CashOpening_Add
 
                     ' ''Add Data To Storage
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(strRedirectFileName & "CALLED", "R")
+                        Session.Add(strRedirectScrId & "CALLED", "R")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
 
                         If IsChildPage = True Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectAction & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectFileName & "&MPT=" & strRedirectPgTy & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectACR & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectScrId & "&MPT=" & strRedirectMnuPath & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectAction & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectFileName & "&MPT=" & strRedirectPgTy, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectACR & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectScrId & "&MPT=" & strRedirectMnuPath, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action)
@@ -254,14 +254,14 @@ Partial Class UL_CashOpening_Add
                     ' Clear redirects from view mode like the other actions. In place, it leaves
                     ' the operation tag unchanged.
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(strRedirectFileName & "CALLED", "L")
+                        Session.Add(strRedirectScrId & "CALLED", "L")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage = True Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectAction & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectFileName & "&MPT=" & strRedirectPgTy & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectACR & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectScrId & "&MPT=" & strRedirectMnuPath & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectAction & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectFileName & "&MPT=" & strRedirectPgTy, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectACR & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectScrId & "&MPT=" & strRedirectMnuPath, False)
                         End If
                     Else
                         'Added for avoiding multiple popup window in cls from toolbar after implementing child win condition
@@ -286,14 +286,14 @@ Partial Class UL_CashOpening_Add
 
                     ' ''Add Data To Storage
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(strRedirectFileName & "CALLED", "H")
+                        Session.Add(strRedirectScrId & "CALLED", "H")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage = True Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectAction & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectFileName & "&MPT=" & strRedirectPgTy & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectACR & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectScrId & "&MPT=" & strRedirectMnuPath & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectAction & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectFileName & "&MPT=" & strRedirectPgTy, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectACR & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectScrId & "&MPT=" & strRedirectMnuPath, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action)
@@ -307,14 +307,14 @@ Partial Class UL_CashOpening_Add
 
                     ' ''Add Data To Storage
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(strRedirectFileName & "CALLED", "G")
+                        Session.Add(strRedirectScrId & "CALLED", "G")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage = True Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectAction & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectFileName & "&MPT=" & strRedirectPgTy & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectACR & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectScrId & "&MPT=" & strRedirectMnuPath & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectAction & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectFileName & "&MPT=" & strRedirectPgTy, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectACR & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectScrId & "&MPT=" & strRedirectMnuPath, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action)
@@ -328,14 +328,14 @@ Partial Class UL_CashOpening_Add
 
                     ' ''Add Data To Storage
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(strRedirectFileName & "CALLED", "U")
+                        Session.Add(strRedirectScrId & "CALLED", "U")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage = True Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectAction & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectFileName & "&MPT=" & strRedirectPgTy & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectACR & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectScrId & "&MPT=" & strRedirectMnuPath & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectAction & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectFileName & "&MPT=" & strRedirectPgTy, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectACR & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectScrId & "&MPT=" & strRedirectMnuPath, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action)
@@ -349,14 +349,14 @@ Partial Class UL_CashOpening_Add
 
                     ' ''Add Data To Storage
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(strRedirectFileName & "CALLED", "E")
+                        Session.Add(strRedirectScrId & "CALLED", "E")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage = True Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectAction & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectFileName & "&MPT=" & strRedirectPgTy & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectACR & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectScrId & "&MPT=" & strRedirectMnuPath & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectAction & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectFileName & "&MPT=" & strRedirectPgTy, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strRedirectACR & "&MID=" & strRedirectPgMnId & "&SCR=" & strRedirectScrId & "&MPT=" & strRedirectMnuPath, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action)

@@ -18,25 +18,24 @@ Partial Public Class UL_CashOpening_Add
         Try
             Dim intCnt As Integer
             Dim drFrmRow As DataRow
-            Dim strCtlID, strFcCntrlID, strDsble, strVisible, strRdOnly, strRwHide, strLoadCtl As String
+            Dim strCtlID, strFcCntrlID, strEnable, strClearCtl, strRdOnly, strRwHide, strVisible As String
             ''' <summary>FrontEnd TaskGroup Functionality Begins</summary>
             With dsFlds
                 For intCnt = 0 To .Tables("TBLOMTASK").Rows.Count - 1
                     drFrmRow = .Tables("TBLOMTASK").Rows(intCnt)
-                    strCtlID = ""
                     strCtlID = Trim(FnChkDBNull(drFrmRow("CTLID"), "String"))
-                    strDsble = LCase(Trim(FnChkDBNull(drFrmRow("ENABLE"), "String")))
-                    strLoadCtl = LCase(Trim(FnChkDBNull(drFrmRow("VISIBLE"), "String")))
+                    strEnable = LCase(Trim(FnChkDBNull(drFrmRow("ENABLE"), "String")))
+                    strVisible = LCase(Trim(FnChkDBNull(drFrmRow("VISIBLE"), "String")))
                     strRdOnly = LCase(Trim(FnChkDBNull(drFrmRow("READONLY"), "String")))
                     strRwHide = LCase(Trim(FnChkDBNull(drFrmRow("ROWHIDE"), "String")))
-                    strVisible = LCase(Trim(FnChkDBNull(drFrmRow("CLEARCTL"), "String")))
+                    strClearCtl = LCase(Trim(FnChkDBNull(drFrmRow("CLEARCTL"), "String")))
                     strFcCntrlID = Trim(FnChkDBNull(drFrmRow("FOCUSTOCTRL"), "String"))
                     ' Rows without a CTLID add no script. When several rows name a focus control,
                     ' the last one is what stays in ViewState.
                     If strCtlID <> "" Then
                         ' The script arguments are CTLID, ENABLE, VISIBLE, READONLY, ROWHIDE and
                         ' CLEARCTL, in that order, trimmed and lowercased except CTLID.
-                        FnOMTaskGroupsProp = FnOMTaskGroupsProp & "FnTaskGroupsProp('" & strCtlID & "','" & strDsble & "','" & strLoadCtl & "','" & strRdOnly & "','" & strRwHide & "','" & strVisible & "')" & vbCrLf
+                        FnOMTaskGroupsProp = FnOMTaskGroupsProp & "FnTaskGroupsProp('" & strCtlID & "','" & strEnable & "','" & strVisible & "','" & strRdOnly & "','" & strRwHide & "','" & strClearCtl & "')" & vbCrLf
                         If strFcCntrlID <> "" Then
                             ViewState("FocusToCtrl") = strFcCntrlID
                             SetFocus(strFcCntrlID)
@@ -125,7 +124,6 @@ Partial Public Class UL_CashOpening_Add
                 intCnt = Pairs.Length - 1
                 For intCount = 0 To intCnt
                     If Pairs(intCount) <> "" Then
-                        ReDim Pair(2)
                         Pair = FnSplit(Pairs(intCount), "|")
                         If Pair.Length > 1 And Pair(0) <> "" Then
                             Session(Pair(0)) = Pair(1)
@@ -247,30 +245,28 @@ Partial Public Class UL_CashOpening_Add
 #End Region
 
 #Region "Fn_Form_Denom_XML"
-    Private Function FnFormDenomXML(ByVal strBOCtrl As TTBusnOptions, Optional ByVal strDenom As CyDenom = Nothing)
+    Private Function FnFormDenomXML(ByVal objBOCtrl As TTBusnOptions, Optional ByVal objDenom As CyDenom = Nothing)
         Try
             Dim blnCyExists As Boolean
             Dim dblCyAmount As Double
-            Dim DsValues As New DataSet
+            Dim DsValues As DataSet
             Dim DsSrvRtn As New DataSet
             ' Nothing is built unless denominations are required and a CyDenom is passed. When
             ' GetXML is empty, DenomDet also keeps its earlier value.
-            If strBOCtrl.IsDenomReq = TTBusnOptions.TTYesNo.Yes And Not IsNothing(strDenom) Then
+            If objBOCtrl.IsDenomReq = TTBusnOptions.TTYesNo.Yes And Not IsNothing(objDenom) Then
                 Dim intCount, IntInRow, IntSrvRow As Integer
-                If strBOCtrl.GetXML <> "" Then
-                    DsSrvRtn = New DataSet
+                If objBOCtrl.GetXML <> "" Then
                     DsSrvRtn.Tables.Add("Table")
-                    Dim dcCod As DataColumnCollection = DsSrvRtn.Tables(0).Columns
                     DsSrvRtn.Tables(0).TableName = "ITEMDET"
                     IntInRow = 0
                     DsSrvRtn.DataSetName = "DenomDet"
-                    Dim DC As DataColumnCollection = dcCod
+                    Dim DC As DataColumnCollection = DsSrvRtn.Tables(0).Columns
                     DC.Add("CyID", Type.GetType("System.String"))
                     DC.Add("Amount", Type.GetType("System.String"))
                     DC.Add("DenAmt", Type.GetType("System.String"))
                     DC.Add("TxnType", Type.GetType("System.String"))
                     DC = Nothing
-                    DsValues = objTdll.FnXMLToDS(strBOCtrl.GetXML, "")
+                    DsValues = objTdll.FnXMLToDS(objBOCtrl.GetXML, "")
                     ' Folds the transaction rows into one row per CyID by summing TxnAmount. For
                     ' example, (USD,100), (EUR,50), (USD,25) gives USD 125 and EUR 50. DsValues
                     ' must hold at least one table.
@@ -317,7 +313,7 @@ Partial Public Class UL_CashOpening_Add
                     Next
                     ' DenAmt is always "0" here, so every currency starts with no denomination
                     ' amount entered.
-                    strDenom.DenomDet = objTdll.FnXMLInAttrFrmt(DsSrvRtn)
+                    objDenom.DenomDet = objTdll.FnXMLInAttrFrmt(DsSrvRtn)
                 End If
             End If
         Catch ex As Exception
@@ -330,7 +326,7 @@ Partial Public Class UL_CashOpening_Add
     Public Function ProcRetKeyFldValFrmSes(ByVal KeyWords As String)
         Try
             Dim dsValues As DataSet
-            Dim retVal As String
+            Dim StrMode As String
             Dim strFuncRetVal() As String
             Dim Keys() As String
             Dim intCnt As Integer
@@ -345,20 +341,18 @@ Partial Public Class UL_CashOpening_Add
             For intCnt = 3 To intCount
                 Select Case intCnt
                     Case 3
-                        HDNOprBrID.Value = Keys(3).ToString()
+                        HDNOprBrID.Value = Keys(3)
                     Case 4
-                        FnSetBlnValue(CHKChkForIDH, Keys(4).ToString())
+                        FnSetBlnValue(CHKChkForIDH, Keys(4))
                     Case 5
                     Case 6
-                        HDNOprID.Value = Keys(6).ToString()
+                        HDNOprID.Value = Keys(6)
                     Case 7
-                        LBLBusnDt.Text = Keys(7).ToString()
+                        LBLBusnDt.Text = Keys(7)
                     Case 8
-                        TTNInsGrpID.Text = Keys(8).ToString()
+                        TTNInsGrpID.Text = Keys(8)
                 End Select
             Next
-            dsValues = New DataSet
-            ReDim strFuncRetVal(2)
             ' The branch, operator, business date and group keys must be set above first, because
             ' this lookup uses them. The first cell of the first returned row is taken as the
             ' cashier value, so an empty result throws.
@@ -368,12 +362,12 @@ Partial Public Class UL_CashOpening_Add
             CBOCshrID.ClearSelection()
             CBOCshrID.Items.FindByValue(dsValues.Tables(0).Rows(0).Item(0)).Selected = True
             If Keys.Length > 2 Then
-                retVal = Keys(2)
+                StrMode = Keys(2)
                 ' A "C" action opens the page as "M", an empty action as "Z", and any other value
                 ' is used as given.
-                If retVal = "C" Then
+                If StrMode = "C" Then
                     ToolTxt.Value = "M"
-                ElseIf retVal = "" Then
+                ElseIf StrMode = "" Then
                     ToolTxt.Value = "Z"
                 Else
                     ToolTxt.Value = Keys(2)
