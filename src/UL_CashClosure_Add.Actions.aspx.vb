@@ -34,14 +34,14 @@ Partial Public Class UL_CashClosure_Add
 
     Private Sub ProcGetUnauthorised()
         Try
-            Dim EventTag As Object
+            Dim rtnVal As Object
             'Get Unauthorised Process Function for the Current Form
             '----- First update the Datasets and retrieve the ChangingFields and then get and set value to the various
 
-            EventTag = FnGetUnauthorised()
+            rtnVal = FnGetUnauthorised()
             ' Any result other than "-1" stops here, before the dataset is re-read or any control
             ' state changes, and the message page is shown for the current toolbar action.
-            If EventTag <> "-1" Then
+            If rtnVal <> "-1" Then
                 FnShowMsgPage(ToolTxt.Value.Trim, False)
                 Exit Sub
             End If
@@ -67,11 +67,11 @@ Partial Public Class UL_CashClosure_Add
 
     Private Sub ProcApprovalAction()
         Try
-            Dim EventTag As Object
+            Dim rtnVal As Object
             '--------   Submit the value to the Business Object which calls into the Data Objects
-            EventTag = FnSaveValues()
+            rtnVal = FnSaveValues()
 
-            If EventTag <> "-1" Then
+            If rtnVal <> "-1" Then
                 FnShowMsgPage(ToolTxt.Value.Trim, False)
                 Exit Sub
             End If
@@ -93,12 +93,12 @@ Partial Public Class UL_CashClosure_Add
 
     Private Sub ProcRejectAction()
         Try
-            Dim EventTag As Object
+            Dim rtnVal As Object
             '----- First update the Datasets and retrieve the ChangingFields and then get and set value to the various
 
-            EventTag = FnSaveValues()
+            rtnVal = FnSaveValues()
 
-            If EventTag <> "-1" Then
+            If rtnVal <> "-1" Then
                 FnShowMsgPage(ToolTxt.Value.Trim, False)
                 Exit Sub
             End If
@@ -117,12 +117,12 @@ Partial Public Class UL_CashClosure_Add
 
     Private Sub ProcConfirmAction()
         Try
-            Dim EventTag As Object
+            Dim rtnVal As Object
             '----- First update the Datasets and retrieve the ChangingFields and then get and set value to the various
 
-            EventTag = FnSaveValues()
+            rtnVal = FnSaveValues()
 
-            If EventTag <> "-1" Then
+            If rtnVal <> "-1" Then
                 FnShowMsgPage(ToolTxt.Value.Trim, False)
                 Exit Sub
             End If
@@ -142,10 +142,10 @@ Partial Public Class UL_CashClosure_Add
 
     Private Sub ProcExecuteAction()
         Try
-            Dim EventTag As Object
-            EventTag = FnExecuteValues()
+            Dim rtnVal As Object
+            rtnVal = FnExecuteValues()
 
-            If EventTag <> "-1" Then
+            If rtnVal <> "-1" Then
                 FnShowMsgPage(ToolTxt.Value.Trim, False)
                 Exit Sub
             End If
@@ -162,11 +162,11 @@ Partial Public Class UL_CashClosure_Add
 
     Private Sub ProcDeleteAction()
         Try
-            Dim EventTag As Object
+            Dim rtnVal As Object
 
-            EventTag = FnDeleteValues()
+            rtnVal = FnDeleteValues()
 
-            If EventTag <> "-1" Then
+            If rtnVal <> "-1" Then
                 FnShowMsgPage(ToolTxt.Value.Trim, False)
                 Exit Sub
             End If
@@ -259,10 +259,10 @@ Partial Public Class UL_CashClosure_Add
 
     Private Sub ProcEditAction()
         Try
-            Dim EventTag As Object
+            Dim rtnVal As Object
             '----- First update the Datasets and retrieve the ChangingFields and then get and set value to the various
-            EventTag = FnRetValues()
-            If EventTag <> "-1" Then
+            rtnVal = FnRetValues()
+            If rtnVal <> "-1" Then
                 FnShowMsgPage(ToolTxt.Value.Trim, False)
                 Exit Sub
             End If
@@ -288,11 +288,11 @@ Partial Public Class UL_CashClosure_Add
 
     Private Sub ProcAddAction()
         Try
-            Dim EventTag As Object
+            Dim rtnVal As Object
             '--------   Submit the value to the Business Object which calls into the Data Objects
-            EventTag = FnRetValues()
+            rtnVal = FnRetValues()
 
-            If EventTag <> "-1" Then
+            If rtnVal <> "-1" Then
                 FnShowMsgPage(ToolTxt.Value.Trim, False)
                 Exit Sub
             End If
@@ -318,16 +318,16 @@ Partial Public Class UL_CashClosure_Add
         ' In Toolbar Page Already Getting For Access Rights
         Try
             Dim strMnPgPth, strACR, strQsTr As String
-            Dim EventTag As Object
+            Dim rtnVal As Object
             Dim PrevstrSCR As String
 
             strQsTr = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
             PrevstrSCR = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
             strMnPgPth = FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
             strACR = FnRetPageHdnVal(HdnPageQryStrVal.Value, 4)
-            EventTag = FnRetValues()
+            rtnVal = FnRetValues()
 
-            If EventTag <> "-1" Then
+            If rtnVal <> "-1" Then
                 FnShowMsgPage(ToolTxt.Value.Trim, False)
                 ' DoLdCMenu records whether the open succeeded: "N" on a failed fetch, "Y" once
                 ' the values are stored.
@@ -444,13 +444,13 @@ Partial Public Class UL_CashClosure_Add
             Dim dvRow, Ubnd As Integer
             Dim xmlNodeList As XmlNodeList
             Dim xmlNode As XmlNode
-            Dim STRSQL As String
+            Dim XPthStr As String
             Ubnd = DView.Count - 1
             For dvRow = 0 To Ubnd
-                STRSQL = "DETAIL/Table[PageCtlName='" & Mid(DView.Item(dvRow).Item("Name"), strModuleCode.Length + 2) & "']/PageCtlName"
+                XPthStr = "DETAIL/Table[PageCtlName='" & Mid(DView.Item(dvRow).Item("Name"), strModuleCode.Length + 2) & "']/PageCtlName"
                 ' Rows whose control name has no DETAIL/Table entry are skipped, and only the
                 ' first PageCtlCaption under a match is overwritten.
-                xmlNode = xmlDoc.SelectSingleNode(STRSQL)
+                xmlNode = xmlDoc.SelectSingleNode(XPthStr)
                 If Not IsNothing(xmlNode) Then
                     xmlNodeList = xmlNode.ParentNode.SelectNodes("PageCtlCaption")
                     If xmlNodeList.Count > 0 Then
@@ -496,8 +496,8 @@ Partial Public Class UL_CashClosure_Add
             ' Segments of HdnPageQryStrVal as used below: 1 goes out as MID, 2 as SCR, 3 as MPT
             ' and 4 as ACR, so the redirect rebuilds the query string the page was opened with.
             strQsTr = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
-            Dim PrevstrSCR As String
-            PrevstrSCR = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
+            Dim strScrId As String
+            strScrId = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
             strMnPgPth = FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
             strACR = FnRetPageHdnVal(HdnPageQryStrVal.Value, 4)
             If ToolTxt.Value.Trim = "G" Then
@@ -511,7 +511,7 @@ Partial Public Class UL_CashClosure_Add
                 ' both written before redirecting, because the add page only sees what was saved
                 ' to storage and session.
                 If FnRtnColValue("evOprtnTag") = "V" Then
-                    Session.Add(PrevstrSCR & "CALLED", "G")
+                    Session.Add(strScrId & "CALLED", "G")
                     FnChangeColValues("evOprtnTag", "G", False)
                     AsgnEntColintoStorage()
                     AsgnDsfldsintoSession()
@@ -519,9 +519,9 @@ Partial Public Class UL_CashClosure_Add
                         ' Passing False keeps the response from ending here, so no
                         ' ThreadAbortException is raised and the caller keeps running before the
                         ' redirect is sent.
-                        Response.Redirect(StrAddPageName & "?ACR=" & strACR & "&MID=" & strQsTr & "&SCR=" & PrevstrSCR & "&MPT=" & strMnPgPth & "&CHILD=YES", False)
+                        Response.Redirect(StrAddPageName & "?ACR=" & strACR & "&MID=" & strQsTr & "&SCR=" & strScrId & "&MPT=" & strMnPgPth & "&CHILD=YES", False)
                     Else
-                        Response.Redirect(StrAddPageName & "?ACR=" & strACR & "&MID=" & strQsTr & "&SCR=" & PrevstrSCR & "&MPT=" & strMnPgPth, False)
+                        Response.Redirect(StrAddPageName & "?ACR=" & strACR & "&MID=" & strQsTr & "&SCR=" & strScrId & "&MPT=" & strMnPgPth, False)
                     End If
                 Else
                     ' evOprtnTag is set before the draft is fetched and storage is written after,
@@ -536,14 +536,14 @@ Partial Public Class UL_CashClosure_Add
                     objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(Now.Date, Global_asax.DateFormat), "History")
                 End If
                 If FnRtnColValue("evOprtnTag") = "V" Then
-                    Session.Add(PrevstrSCR & "CALLED", "H")
+                    Session.Add(strScrId & "CALLED", "H")
                     FnChangeColValues("evOprtnTag", "H", False)
                     AsgnEntColintoStorage()
                     AsgnDsfldsintoSession()
                     If IsChildPage Then
-                        Response.Redirect(StrAddPageName & "?ACR=" & strACR & "&MID=" & strQsTr & "&SCR=" & PrevstrSCR & "&MPT=" & strMnPgPth & "&CHILD=YES", False)
+                        Response.Redirect(StrAddPageName & "?ACR=" & strACR & "&MID=" & strQsTr & "&SCR=" & strScrId & "&MPT=" & strMnPgPth & "&CHILD=YES", False)
                     Else
-                        Response.Redirect(StrAddPageName & "?ACR=" & strACR & "&MID=" & strQsTr & "&SCR=" & PrevstrSCR & "&MPT=" & strMnPgPth, False)
+                        Response.Redirect(StrAddPageName & "?ACR=" & strACR & "&MID=" & strQsTr & "&SCR=" & strScrId & "&MPT=" & strMnPgPth, False)
                     End If
                 Else
                     FnChangeColValues("evOprtnTag", "H", False)
@@ -556,14 +556,14 @@ Partial Public Class UL_CashClosure_Add
                     objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(Now.Date, Global_asax.DateFormat), "GetUnauthorised")
                 End If
                 If FnRtnColValue("evOprtnTag") = "V" Then
-                    Session.Add(PrevstrSCR & "CALLED", "U")
+                    Session.Add(strScrId & "CALLED", "U")
                     FnChangeColValues("evOprtnTag", "U", False)
                     AsgnEntColintoStorage()
                     AsgnDsfldsintoSession()
                     If IsChildPage Then
-                        Response.Redirect(StrAddPageName & "?ACR=" & strACR & "&MID=" & strQsTr & "&SCR=" & PrevstrSCR & "&MPT=" & strMnPgPth & "&CHILD=YES", False)
+                        Response.Redirect(StrAddPageName & "?ACR=" & strACR & "&MID=" & strQsTr & "&SCR=" & strScrId & "&MPT=" & strMnPgPth & "&CHILD=YES", False)
                     Else
-                        Response.Redirect(StrAddPageName & "?ACR=" & strACR & "&MID=" & strQsTr & "&SCR=" & PrevstrSCR & "&MPT=" & strMnPgPth, False)
+                        Response.Redirect(StrAddPageName & "?ACR=" & strACR & "&MID=" & strQsTr & "&SCR=" & strScrId & "&MPT=" & strMnPgPth, False)
                     End If
                 Else
                     FnChangeColValues("evOprtnTag", "U", False)

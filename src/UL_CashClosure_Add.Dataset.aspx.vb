@@ -114,7 +114,7 @@ Partial Public Class UL_CashClosure_Add
             With dsFlds.Tables("TBLCONTROL").Rows(0)
 
                 .Item("ChkForIDH") = FnRtnBlnValue(CHKChkForIDH)
-                .Item("CshrID") = HDNCshrID.Value.ToString
+                .Item("CshrID") = HDNCshrID.Value
                 ' Each control property copied here is written back under the same column in
                 ' FnRetriveFromDs. A new field needs a column in FnInitDataset and a matching line
                 ' here, in FnRetriveFromDs and in FnClearDataset.
@@ -133,11 +133,11 @@ Partial Public Class UL_CashClosure_Add
                 .Item("BusnColumns") = TTBCSHClosure.BusnColumns
                 .Item("BusnHdnColumns") = TTBCSHClosure.BusnHdnColumns
                 .Item("GetGridRowsCnt") = TTBCSHClosure.GetGridRowsCnt
-                .Item("OprtnName") = HDNOprtnName.Value.ToString
-                .Item("OprBrID") = HDNOprBrID.Value.ToString
-                .Item("Login") = HDNLogin.Value.ToString
-                .Item("TxnSrc") = HDNTxnSrc.Value.ToString
-                .Item("IsDenmReq") = HdnIsDenmReq.Value.ToString
+                .Item("OprtnName") = HDNOprtnName.Value
+                .Item("OprBrID") = HDNOprBrID.Value
+                .Item("Login") = HDNLogin.Value
+                .Item("TxnSrc") = HDNTxnSrc.Value
+                .Item("IsDenmReq") = HdnIsDenmReq.Value
             End With
 
             If dsFlds.Tables("CSH_tInstLdgrHdr").Rows.Count <= 0 Then
@@ -149,14 +149,14 @@ Partial Public Class UL_CashClosure_Add
 
                 ' SelectedItem is Nothing when the list has no selection, so a cashier must be
                 ' selected before this runs. The currency list below has the same requirement.
-                .Item("CshrID") = CBOCshrID.SelectedItem.Value.ToString
-                .Item("BusnDt") = LBLBusnDt.Text.ToString
-                .Item("CyID") = CBOCyID.SelectedItem.Value.ToString
+                .Item("CshrID") = CBOCshrID.SelectedItem.Value
+                .Item("BusnDt") = LBLBusnDt.Text
+                .Item("CyID") = CBOCyID.SelectedItem.Value
                 .Item("InsGrpID") = TTNInsGrpID.NumericValue
-                .Item("BrID") = LBLBrID.Text.ToString
-                .Item("AcctID") = CType(TXTAcctID, TextBox).Text.ToString
-                .Item("OprID") = HDNOprID.Value.ToString
-                .Item("PrdID") = HDNPrdID.Value.ToString
+                .Item("BrID") = LBLBrID.Text
+                .Item("AcctID") = TXTAcctID.Text
+                .Item("OprID") = HDNOprID.Value
+                .Item("PrdID") = HDNPrdID.Value
             End With
 
             If dsFlds.Tables("TBLCONTROLDEF").Rows.Count <= 0 Then
@@ -164,7 +164,7 @@ Partial Public Class UL_CashClosure_Add
                 dsFlds.Tables("TBLCONTROLDEF").Rows.Add(dtFlds3)
             End If
             With dsFlds.Tables("TBLCONTROLDEF").Rows(0)
-                .Item("HDU_PK_ID") = HDN_HDU_PK_ID.Value.ToString
+                .Item("HDU_PK_ID") = HDN_HDU_PK_ID.Value
             End With
 
             If dsFlds.Tables("TBLOMTASK").Rows.Count <= 0 Then
@@ -239,9 +239,9 @@ Partial Public Class UL_CashClosure_Add
                 ' CyID must be one of the currency values in the list.
                 CBOCyID.Items.FindByValue(FnChkDBNull(.Item("CyID"), "String")).Selected = True
                 ' InsGrpID is a Double column but is shown as text in the control.
-                CType(TTNInsGrpID, TextBox).Text = FnChkDBNull(.Item("InsGrpID"), "Double")
+                TTNInsGrpID.Text = FnChkDBNull(.Item("InsGrpID"), "Double")
                 LBLBrID.Text = FnChkDBNull(.Item("BrID"), "String")
-                CType(TXTAcctID, TextBox).Text = FnChkDBNull(.Item("AcctID"), "String")
+                TXTAcctID.Text = FnChkDBNull(.Item("AcctID"), "String")
                 HDNOprID.Value = FnChkDBNull(.Item("OprID"), "String")
                 HDNPrdID.Value = FnChkDBNull(.Item("PrdID"), "String")
             End With
@@ -379,7 +379,7 @@ Partial Public Class UL_CashClosure_Add
     Function FnClearKeyCtls()
         Try
             FnSetBlnValue(CHKChkForIDH, False)
-            CType(TTNInsGrpID, TextBox).Text = ""
+            TTNInsGrpID.Text = ""
         Catch
             Throw
         End Try
@@ -390,11 +390,11 @@ Partial Public Class UL_CashClosure_Add
         ' otherwise focus is left where it is.
         Try
             If IsChildPage = True Then
-                If CType(TXTAcctID, WebControl).Enabled = True Then
+                If TXTAcctID.Enabled = True Then
                     SetFocus("TXTAcctID")
                 End If
             Else
-                If CType(TXTAcctID, WebControl).Enabled = True Then
+                If TXTAcctID.Enabled = True Then
                     SetFocus("TXTAcctID")
                 End If
             End If
@@ -415,7 +415,7 @@ Partial Public Class UL_CashClosure_Add
     Function FnEnableCtls(ByVal Enabled As Boolean)
         Try
             LBLBrID.Enabled = Enabled
-            CType(TXTAcctID, WebControl).Enabled = Enabled
+            TXTAcctID.Enabled = Enabled
             DENCSHDenmDetl.Enabled = Enabled
             TTBCSHClosure.Enabled = Enabled
             ' In the U, H and V modes the grid stays enabled even when Enabled is False, so it can
@@ -462,7 +462,7 @@ Partial Public Class UL_CashClosure_Add
             CBOCshrID.Enabled = Enabled
             LBLBusnDt.Enabled = Enabled
             CBOCyID.Enabled = Enabled
-            CType(TTNInsGrpID, WebControl).Enabled = Enabled
+            TTNInsGrpID.Enabled = Enabled
         Catch
             Throw
         End Try
@@ -604,11 +604,11 @@ Partial Public Class UL_CashClosure_Add
         Try
 
             With TTBCSHClosure
-                .Currency = CBOCyID.SelectedItem.Value.ToString
-                .Operation = HDNOprID.Value.ToString
-                .GetAcctID = CType(TXTAcctID, TextBox).Text.ToString
-                .GetPrdID = HDNPrdID.Value.ToString
-                .BrID = LBLBrID.Text.ToString
+                .Currency = CBOCyID.SelectedItem.Value
+                .Operation = HDNOprID.Value
+                .GetAcctID = TXTAcctID.Text
+                .GetPrdID = HDNPrdID.Value
+                .BrID = LBLBrID.Text
                 .GetBusnsDt = Session("evBusnsDt")
                 .GetOprBrID = Session("evBrID")
                 ' Position 1 of HdnPageQryStrVal feeds GetMnuID and position 2 feeds ScreenID.

@@ -6,35 +6,35 @@ Partial Public Class UL_CashClosure_Add
     Private Function FnGetIt()
         Try
             Dim StrVal As String = Request.Form("txtGetIt").ToUpper
-            Dim ClsVar As Collection = New Collection
-            ClsVar = objUIFunctions.FnGetItCommon(StrVal, FnRetPageHdnVal(HdnPageQryStrVal.Value, 2), Session("evUsrId"), Session("evJobRole"))
-            If IsNothing(ClsVar) Then
+            Dim CollScrDtl As Collection
+            CollScrDtl = objUIFunctions.FnGetItCommon(StrVal, FnRetPageHdnVal(HdnPageQryStrVal.Value, 2), Session("evUsrId"), Session("evJobRole"))
+            If IsNothing(CollScrDtl) Then
                 SetFocus("txtGetIt")
             Else
                 Session("BtnTriggered") = "btnGetIt"
-                If ClsVar("HasValues") = -1 Then
+                If CollScrDtl("HasValues") = -1 Then
                     Dim OriginalQryStr As String = HdnPageQryStrVal.Value
-                    HdnPageQryStrVal.Value = ClsVar("MnuId") + "|"
-                    HdnPageQryStrVal.Value += ClsVar("ScreenId") + "|"
-                    HdnPageQryStrVal.Value += ClsVar("MenuPath") + "|"
-                    HdnPageQryStrVal.Value += ClsVar("AccessRights")
-                    Session.Item(ClsVar("ScreenId") & "CALLED") = ClsVar("ScrAcronym") + StrSeperator
-                    Session.Item(ClsVar("ScreenId") & "CALLED") += ClsVar("ScrType") + StrSeperator
-                    Session.Item(ClsVar("ScreenId") & "CALLED") += ClsVar("Mode") + StrSeperator
-                    Session.Item(ClsVar("ScreenId") & "CALLED") += ClsVar("KeyFields")
-                    Session.Item(ClsVar("ScreenId") & "PrntTlBarAXN") = ClsVar("Mode")
-                    If ClsVar("SplitLength") > 1 Then
-                        Select Case UCase(ClsVar("ScrType"))
+                    HdnPageQryStrVal.Value = CollScrDtl("MnuId") + "|"
+                    HdnPageQryStrVal.Value += CollScrDtl("ScreenId") + "|"
+                    HdnPageQryStrVal.Value += CollScrDtl("MenuPath") + "|"
+                    HdnPageQryStrVal.Value += CollScrDtl("AccessRights")
+                    Session.Item(CollScrDtl("ScreenId") & "CALLED") = CollScrDtl("ScrAcronym") + StrSeperator
+                    Session.Item(CollScrDtl("ScreenId") & "CALLED") += CollScrDtl("ScrType") + StrSeperator
+                    Session.Item(CollScrDtl("ScreenId") & "CALLED") += CollScrDtl("Mode") + StrSeperator
+                    Session.Item(CollScrDtl("ScreenId") & "CALLED") += CollScrDtl("KeyFields")
+                    Session.Item(CollScrDtl("ScreenId") & "PrntTlBarAXN") = CollScrDtl("Mode")
+                    If CollScrDtl("SplitLength") > 1 Then
+                        Select Case UCase(CollScrDtl("ScrType"))
                             Case "EV"
                                 Session("evScrType") = "EV"
-                                RegisterStartupScript("OpenNewWindow", ClsVar("PageType"))
+                                RegisterStartupScript("OpenNewWindow", CollScrDtl("PageType"))
                             Case "N"
-                                RegisterStartupScript("OpenNewWindow", ClsVar("PageType"))
+                                RegisterStartupScript("OpenNewWindow", CollScrDtl("PageType"))
                             Case Else
-                                Response.Redirect(ClsVar("PageType"), False)
+                                Response.Redirect(CollScrDtl("PageType"), False)
                         End Select
                     Else
-                        Response.Redirect(ClsVar("PageType"), False)
+                        Response.Redirect(CollScrDtl("PageType"), False)
                     End If
                     HdnPageQryStrVal.Value = OriginalQryStr
                 End If
@@ -129,31 +129,31 @@ Partial Public Class UL_CashClosure_Add
             XDoc.LoadXml(StrRtnErrMsg)
             XReadMsg = XDoc.SelectSingleNode("ERRMSG")
             If XReadMsg.SelectNodes("MSGBOXSET").Count > 0 Then
-                FnMsgBoxSettings(XDoc, defFocus, defEvent, btnType)
+                FnMsgBoxSettings(XDoc, btnType, defFocus, defEvent)
             Else
                 Select Case Action
                     Case "F", "V", "D"
                     Case "N", "M", "R", "H", "G", "U", "E", "PB", "Z"
+                        btnType = "ok"
                         defFocus = "ok"
                         defEvent = "ok"
-                        btnType = "ok"
                     Case "C", "A"
                         If FnIsMsgTypeExist(StrRtnErrMsg, "BRExceptions") Then
                             StrRtnErrMsg = FnSetTagValue(StrRtnErrMsg, "MSGVALUE", " Do You Want to Continue? ")
-                            defFocus = "yesno"
-                            defEvent = "yes"
-                            btnType = "no"
+                            btnType = "yesno"
+                            defFocus = "yes"
+                            defEvent = "no"
                         Else
+                            btnType = "ok"
                             defFocus = "ok"
                             defEvent = "ok"
-                            btnType = "ok"
                         End If
                 End Select
             End If
             If Action = "E" And FnGetTagValue(StrRtnErrMsg, "MSGVALUE") = "" Then
                 FnRetriveFromDs()
             Else
-                StrVal = "<SCRIPT language='javascript'>FnDispMsg('" & HttpUtility.JavaScriptStringEncode(StrRtnErrMsg) & "','','','" & defFocus & "', 'Alert',true,'" & defEvent & "','" & btnType & "');"
+                StrVal = "<SCRIPT language='javascript'>FnDispMsg('" & HttpUtility.JavaScriptStringEncode(StrRtnErrMsg) & "','','','" & btnType & "', 'Alert',true,'" & defFocus & "','" & defEvent & "');"
                 If AfterTbAction = True And FnIsMsgTypeExist(StrRtnErrMsg, "Process") Then
                     If ViewState("ScrType") <> Nothing Then
                         StrScrType = ViewState("ScrType")
@@ -207,13 +207,13 @@ Partial Public Class UL_CashClosure_Add
 
     Private Function FnGetTagValue(ByVal Str As String, ByVal TagName As String) As String
         Try
-            Dim X As XmlDocument
-            Dim L As XmlNodeList
-            X = New XmlDocument
-            X.LoadXml(Str)
-            L = X.GetElementsByTagName(TagName)
-            If L.Count > 0 Then
-                Return L(0).InnerXml
+            Dim XDoc As XmlDocument
+            Dim XNodeList As XmlNodeList
+            XDoc = New XmlDocument
+            XDoc.LoadXml(Str)
+            XNodeList = XDoc.GetElementsByTagName(TagName)
+            If XNodeList.Count > 0 Then
+                Return XNodeList(0).InnerXml
             Else
                 Return ""
             End If
@@ -224,7 +224,7 @@ Partial Public Class UL_CashClosure_Add
 
     Private Function FnRetPageHdnVal(ByVal Value As String, ByVal ForMenuOrScreenOrPathOrRights As Integer) As String
         Try
-            Dim Vals(4) As String
+            Dim Vals() As String
             Vals = Split(Value, "|")
             If Vals.Length >= ForMenuOrScreenOrPathOrRights Then
                 Return Vals(ForMenuOrScreenOrPathOrRights - 1)
@@ -238,11 +238,9 @@ Partial Public Class UL_CashClosure_Add
 
     Private Function FnGetUnAuthorizedId(ByVal ScrId As String, ByVal KeyFields As String)
         Try
-            Dim StrAryVal(2) As String
-            Dim UserId As String
-            UserId = Session("UNQID")
-            StrAryVal = objUIFunctions.FnGetUnAuthorizedId(UserId, ScrId, KeyFields)
-            Return StrAryVal
+            Dim StrUnqId As String
+            StrUnqId = Session("UNQID")
+            Return objUIFunctions.FnGetUnAuthorizedId(StrUnqId, ScrId, KeyFields)
         Catch ex As Exception
             Throw
         End Try
@@ -340,11 +338,11 @@ Partial Public Class UL_CashClosure_Add
 
     Private Function FnGetItAction()
         Try
-            Dim strNow As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
-            If Not Session(strNow & "PrntTlBarAXN") Is Nothing Then
-                If Not Session(strNow & "CALLED") Is Nothing Then
-                    FnChangeColValues("evOprtnTag", Session(strNow & "PrntTlBarAXN"))
-                    ProcRetKeyFldValFrmSes(Session(strNow & "CALLED"))
+            Dim strScrId As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
+            If Not Session(strScrId & "PrntTlBarAXN") Is Nothing Then
+                If Not Session(strScrId & "CALLED") Is Nothing Then
+                    FnChangeColValues("evOprtnTag", Session(strScrId & "PrntTlBarAXN"))
+                    ProcRetKeyFldValFrmSes(Session(strScrId & "CALLED"))
                 End If
             End If
         Catch ex As Exception

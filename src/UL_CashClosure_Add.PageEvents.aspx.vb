@@ -36,7 +36,7 @@ Partial Public Class UL_CashClosure_Add
         Dim StrScript As String
         Dim xmlDom As XmlDocument
         Dim StrLoadScript As String
-        Dim blnFnRes As Object
+        Dim rtnVal As Object
         Dim StrPostScript As String
         Try
 
@@ -198,11 +198,11 @@ Partial Public Class UL_CashClosure_Add
                         End If
                     End If
                     '*** Function Call for Page initialisation Dropdowns,Session parameters etc..,
-                    blnFnRes = FnPageInitFuncs()  '*** fun call for dropdwns,sessions or Enabling or disabling controls etc...,
+                    rtnVal = FnPageInitFuncs()  '*** fun call for dropdwns,sessions or Enabling or disabling controls etc...,
 
                     ' The page init result is an Object compared to the string "-1". Any other
                     ' value means an error message is shown and page setup stops here.
-                    If blnFnRes <> "-1" Then
+                    If rtnVal <> "-1" Then
                         '*** this is to show Error Message Immediateley For TxT-ToolBar is taken from the Hidden field 
                         ViewState("IsFromPostBack") = "True"
                         FnShowMsgPage(Left(FnRtnColValue("evOprtnTag"), 1), False)
@@ -259,15 +259,15 @@ Partial Public Class UL_CashClosure_Add
     End Sub
     Private Sub Page_PreRender(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.PreRender
         Dim StrScript As String
-        Dim strTemp As String
+        Dim strScrId As String
         Try
 
-            strTemp = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
+            strScrId = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
             If Not IsPostBack Then
                 ' On first load the parent toolbar keys are cleared here, after Page_Load has used
                 ' them. This stops a later open of the same page from replaying them.
-                If Session(strTemp & "PrntTlBarAXN") IsNot Nothing Then Session.Remove(strTemp & "PrntTlBarAXN")
-                If Session(strTemp & "CALLED") IsNot Nothing Then Session.Remove(strTemp & "CALLED")
+                If Session(strScrId & "PrntTlBarAXN") IsNot Nothing Then Session.Remove(strScrId & "PrntTlBarAXN")
+                If Session(strScrId & "CALLED") IsNot Nothing Then Session.Remove(strScrId & "CALLED")
             End If
 
             ' The task runs here only if no "ExecuteTask" script was registered earlier in the
@@ -304,16 +304,15 @@ Partial Public Class UL_CashClosure_Add
         End Try
     End Sub
     Private Sub btnHidden_ServerClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnHidden.ServerClick
-        Dim blnFuncRes As Object
-        Dim StrScript As String
+        Dim rtnVal As Object
 
         Try
             btnHidden.Attributes.Add("OnServerClick", "fnOnProcessStart();")
 
 
-            blnFuncRes = FnUIEventRtnFuncs("btnHidden", "ServerClick")
+            rtnVal = FnUIEventRtnFuncs("btnHidden", "ServerClick")
             '*** this is to show Error Message Immediateley For TxT-ToolBar is taken from the Hidden field 
-            If blnFuncRes <> "-1" Then
+            If rtnVal <> "-1" Then
                 ' The format is "flag#control". btnHdnErrMsg_ServerClick splits it on "#", keeps
                 ' the flag and sets focus to the named control.
                 ViewState("IsFromEvent") = "True#btnHidden"
@@ -330,8 +329,7 @@ Partial Public Class UL_CashClosure_Add
             ' Any special value left by the OM side is sent to the client as a startup script
             ' under the "btnHidden" key.
             If Not FnRtnColValue("evOMSplValue") = "" Then
-                StrScript = FnRtnColValue("evOMSplValue")
-                RegisterStartupScript("btnHidden", StrScript)
+                RegisterStartupScript("btnHidden", FnRtnColValue("evOMSplValue"))
             End If
         Catch ex As Exception
             ExceptionManager.Publish(ex)
@@ -407,8 +405,7 @@ Partial Public Class UL_CashClosure_Add
     'To allow override. Code added to handle the error message via toolbar 
     Private Sub btnHdnErrMsg_ServerClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnHdnErrMsg.ServerClick
         Try
-            Dim ValReturned As String = HdnErrMsgvalue.Value
-            If ValReturned = "Y" Then
+            If HdnErrMsgvalue.Value = "Y" Then
                 Me.blnAllowOverride = True
                 '*** Calling all ToolBar Action in the Event Handler or PageCycle
                 '*** is not recomended here because the Toobar behaviour at this state needs be only one 

@@ -65,14 +65,13 @@ Partial Public Class UL_CashClosure_Add
             FnRetriveFromDs()
             FnAssgnSessValFrmOM()
             If FnRtnColValue("evOMSplValue") <> "" Then
-                Dim strStartup As String = fnRtnColValue("evOMSplValue")
-                RegisterStartupScript("CBOCyID", strStartup)
+                RegisterStartupScript("CBOCyID", FnRtnColValue("evOMSplValue"))
             End If
             strChldSpnFunc = "<SCRIPT language='javascript'>function OnLoad(){FnAppropriate('','TTBCSHClosure');} OnLoad()</SCRIPT>"
             RegisterStartupScript("Approp", strChldSpnFunc)
 
             'showing pending details automatically without doing control trigger
-            TTBCSHClosure.GetAcctID = TXTAcctID.Text.ToString
+            TTBCSHClosure.GetAcctID = TXTAcctID.Text
             
             If TTBCSHClosure.ShowPending = "Y" Then
                 Dim strStartup As String = "<SCRIPT language='javascript'>function OnLoad(){FnShowPendingDet('TTBCSHClosure');} OnLoad()</SCRIPT>"
@@ -108,13 +107,12 @@ Partial Public Class UL_CashClosure_Add
             FnRetriveFromDs()
             FnAssgnSessValFrmOM()
             If FnRtnColValue("evOMSplValue") <> "" Then
-                Dim strStartup As String = fnRtnColValue("evOMSplValue")
-                RegisterStartupScript("TXTAcctID", strStartup)
+                RegisterStartupScript("TXTAcctID", FnRtnColValue("evOMSplValue"))
             End If
             strChldSpnFunc = "<SCRIPT language='javascript'>function OnLoad(){FnAppropriate('','TTBCSHClosure');} OnLoad()</SCRIPT>"
             RegisterStartupScript("Approp", strChldSpnFunc)
 
-            TTBCSHClosure.GetAcctID = TXTAcctID.Text.ToString
+            TTBCSHClosure.GetAcctID = TXTAcctID.Text
 
             If TTBCSHClosure.ShowPending = "Y" Then
                 'automatically opening pending details without a trigger
@@ -248,7 +246,7 @@ Partial Public Class UL_CashClosure_Add
     
 
     Private Sub ProcBtnUp()
-        Dim dsMenuPathdetl As New DataSet
+        Dim dsMenuPathdetl As DataSet
         Dim strLnkUp As String
         Dim lnkOpen As String
         Dim strMnuType As String
@@ -285,7 +283,7 @@ Partial Public Class UL_CashClosure_Add
     '                   PROCBTNCLOSE
     ' ********************************************************************************
     Private Sub ProcBtnClose()
-        Dim dsMenuPathdetl As New DataSet
+        Dim dsMenuPathdetl As DataSet
         Dim strLnkUp As String
         Dim lnkOpen As String
         Dim strMnuType As String

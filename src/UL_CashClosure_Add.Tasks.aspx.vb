@@ -27,7 +27,7 @@ Partial Class UL_CashClosure_Add
             Dim ScriptText As String = "<SCRIPT language='javascript'>" & "function OnLoad(){FnAppropriate(" & "'" & "" & "'" & ",'TTBCSHClosure'" & ");} OnLoad()" & "</SCRIPT>"
             RegisterStartupScript("Approp", ScriptText)
 
-            TTBCSHClosure.GetAcctID = TXTAcctID.Text.ToString()
+            TTBCSHClosure.GetAcctID = TXTAcctID.Text
 
             ' ShowPending is read after GetAcctID is set, so the pending check sees the account ID
             ' typed on the page.
@@ -37,9 +37,9 @@ Partial Class UL_CashClosure_Add
             End If
 
             With TTBCSHClosure
-                .GetAcctID = TXTAcctID.Text.ToString()
-                .GetPrdID = HDNPrdID.Value.ToString()
-                .BrID = LBLBrID.Text.ToString()
+                .GetAcctID = TXTAcctID.Text
+                .GetPrdID = HDNPrdID.Value
+                .BrID = LBLBrID.Text
             End With
 
         Catch
@@ -134,15 +134,15 @@ Partial Class UL_CashClosure_Add
 
             ' The task name is kept in ViewState so that it survives the postback.
             ViewState("ScrTaskName") = FnRtnColValue("evTaskName")
-            Dim strTaskName As String
+            Dim strTaskScript As String
             If ViewState("ScrTaskName") <> "" Then
-                strTaskName = "<SCRIPT language='javascript'>" & FnSplitTaskGrp(ViewState("ScrTaskName"), "FnExecuteTasks") & "</SCRIPT>"
+                strTaskScript = "<SCRIPT language='javascript'>" & FnSplitTaskGrp(ViewState("ScrTaskName"), "FnExecuteTasks") & "</SCRIPT>"
                 ' A startup script is emitted only once per key, so a call with IsFromPB set uses
                 ' its own key and does not collide with a normal call.
                 If IsFromPB = False Then
-                    RegisterStartupScript("ExecuteTask", strTaskName)
+                    RegisterStartupScript("ExecuteTask", strTaskScript)
                 Else
-                    RegisterStartupScript("DefaultExecuteTask", strTaskName)
+                    RegisterStartupScript("DefaultExecuteTask", strTaskScript)
                 End If
                 ' The same task group is first sent to the browser as script, then run on the
                 ' server.

@@ -22,15 +22,15 @@ Partial Public Class UL_CashClosure_Add
     Private Function FnToolbarActions(ByVal Action As String, Optional ByVal blnFrmShowMsg As Boolean = False)
 
         '---- Variable Declarations 
-        Dim trnref As String
-        ' DEid is the screen id from slot 2. It forms part of the session key and is also sent as
+        Dim strMnuID As String
+        ' strScrId is the screen id from slot 2. It forms part of the session key and is also sent as
         ' SCR.
-        Dim DEid As String
+        Dim strScrId As String
         Dim scrid As String
-        ' prntid comes from slot 3 and is sent as MPT in every redirect.
-        Dim prntid As String ' To Be used for specifying redirect item!
-        ' Acrid comes from slot 4 and is sent as ACR in every redirect.
-        Dim Acrid As String 'For specifying the menu item though call coming from GroupMenu.aspx page!
+        ' strMnPgPth is the menu path from slot 3 and is sent as MPT in every redirect.
+        Dim strMnPgPth As String ' To Be used for specifying redirect item!
+        ' strACR holds the access rights from slot 4 and is sent as ACR in every redirect.
+        Dim strACR As String 'For specifying the menu item though call coming from GroupMenu.aspx page!
         Dim gdteCurDate As DateTime
 
         Try
@@ -39,14 +39,13 @@ Partial Public Class UL_CashClosure_Add
             ' The last character of the current operation tag is kept before any branch changes
             ' it, because the Execute branch puts the tag back to this value once it has run.
             ViewState("PreTBAction") = Right(FnRtnColValue("evOprtnTag"), 1)
-            ' The hidden query value holds the slots read here: 1 is the transaction reference
-            ' (sent as MID), 2 the screen id (SCR), 3 the parent used for redirects (MPT), and 4
-            ' the menu item (ACR).
-            trnref = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
+            ' The hidden query value holds the slots read here: 1 is the menu id (sent as MID),
+            ' 2 the screen id (SCR), 3 the menu path (MPT), and 4 the access rights (ACR).
+            strMnuID = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
             '00000 New Part 00000
-            DEid = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
-            prntid = FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
-            Acrid = FnRetPageHdnVal(HdnPageQryStrVal.Value, 4)
+            strScrId = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
+            strMnPgPth = FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
+            strACR = FnRetPageHdnVal(HdnPageQryStrVal.Value, 4)
             '00000 End New Part 00000
 
             '---- Check Action
@@ -65,7 +64,7 @@ Partial Public Class UL_CashClosure_Add
                         ' In view mode the chosen action letter is stored under the screen id plus
                         ' "CALLED", so the page reached by the redirect can tell which toolbar
                         ' action was requested.
-                        Session.Add(DEid + "CALLED", "F")
+                        Session.Add(strScrId + "CALLED", "F")
                         ' The tag is changed and the storage calls run before the redirect, so the
                         ' next request sees the new mode and the entered values.
                         FnChangeColValues("evOprtnTag", Action, False)
@@ -75,9 +74,9 @@ Partial Public Class UL_CashClosure_Add
                             ' Child pages add CHILD=YES so the redirected page keeps its child
                             ' behaviour. Passing False does not end the response, so the code
                             ' below the Select Case still runs.
-                            Response.Redirect(StrAddPageName & "?ACR=" & Acrid & "&MID=" & trnref & "&SCR=" & DEid & "&MPT=" & prntid & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACR & "&MID=" & strMnuID & "&SCR=" & strScrId & "&MPT=" & strMnPgPth & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & Acrid & "&MID=" & trnref & "&SCR=" & DEid & "&MPT=" & prntid, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACR & "&MID=" & strMnuID & "&SCR=" & strScrId & "&MPT=" & strMnPgPth, False)
                         End If
                     Else
                         ' Draft and Confirm are the only actions that pass True as the third
@@ -106,14 +105,14 @@ Partial Public Class UL_CashClosure_Add
                     If FnRtnColValue("evOprtnTag") = "V" Then
                         ' Delete in view mode only records the request and redirects.
                         ' ProcDeleteAction runs only when the screen is not in view mode.
-                        Session.Add(DEid + "CALLED", "D")
+                        Session.Add(strScrId + "CALLED", "D")
                         FnChangeColValues("evOprtnTag", Action, False)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If (IsChildPage = True) Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & Acrid & "&MID=" & trnref & "&SCR=" & DEid & "&MPT=" & prntid & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACR & "&MID=" & strMnuID & "&SCR=" & strScrId & "&MPT=" & strMnPgPth & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & Acrid & "&MID=" & trnref & "&SCR=" & DEid & "&MPT=" & prntid, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACR & "&MID=" & strMnuID & "&SCR=" & strScrId & "&MPT=" & strMnPgPth, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action, False)
@@ -131,14 +130,14 @@ Partial Public Class UL_CashClosure_Add
                     If FnRtnColValue("evOprtnTag") = "V" Then
                         ' Add in view mode hands off to the entry page through the redirect.
                         ' ProcAddAction runs only outside view mode.
-                        Session.Add(DEid + "CALLED", "N")
+                        Session.Add(strScrId + "CALLED", "N")
                         FnChangeColValues("evOprtnTag", Action, False)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If (IsChildPage = True) Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & Acrid & "&MID=" & trnref & "&SCR=" & DEid & "&MPT=" & prntid & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACR & "&MID=" & strMnuID & "&SCR=" & strScrId & "&MPT=" & strMnPgPth & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & Acrid & "&MID=" & trnref & "&SCR=" & DEid & "&MPT=" & prntid, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACR & "&MID=" & strMnuID & "&SCR=" & strScrId & "&MPT=" & strMnPgPth, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action, False)
@@ -155,14 +154,14 @@ Partial Public Class UL_CashClosure_Add
                     If FnRtnColValue("evOprtnTag") = "V" Then
                         ' Modify follows the same pattern: a redirect from view mode, and
                         ' ProcEditAction otherwise.
-                        Session.Add(DEid + "CALLED", "M")
+                        Session.Add(strScrId + "CALLED", "M")
                         FnChangeColValues("evOprtnTag", Action, False)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If (IsChildPage = True) Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & Acrid & "&MID=" & trnref & "&SCR=" & DEid & "&MPT=" & prntid & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACR & "&MID=" & strMnuID & "&SCR=" & strScrId & "&MPT=" & strMnPgPth & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & Acrid & "&MID=" & trnref & "&SCR=" & DEid & "&MPT=" & prntid, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACR & "&MID=" & strMnuID & "&SCR=" & strScrId & "&MPT=" & strMnPgPth, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action, False)
@@ -177,7 +176,7 @@ Partial Public Class UL_CashClosure_Add
                     End If
                     ' Confirmation Message Call
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(DEid + "CALLED", "Z")
+                        Session.Add(strScrId + "CALLED", "Z")
                         FnChangeColValues("evOprtnTag", Action, False)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
@@ -185,7 +184,7 @@ Partial Public Class UL_CashClosure_Add
                         ' non-child page. It then exits, which skips the final storage calls,
                         ' since these already ran just above.
                         If (IsChildPage = False) Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & Acrid & "&MID=" & trnref & "&SCR=" & DEid & "&MPT=" & prntid, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACR & "&MID=" & strMnuID & "&SCR=" & strScrId & "&MPT=" & strMnPgPth, False)
                             Exit Function
                         End If
                     End If
@@ -213,14 +212,14 @@ Partial Public Class UL_CashClosure_Add
                     If FnRtnColValue("evOprtnTag") = "V" Then
                         ' Confirm from view mode redirects with False as the third argument.
                         ' Outside view mode it passes True before ProcConfirmAction.
-                        Session.Add(DEid + "CALLED", "C")
+                        Session.Add(strScrId + "CALLED", "C")
                         FnChangeColValues("evOprtnTag", Action, False)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If (IsChildPage = True) Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & Acrid & "&MID=" & trnref & "&SCR=" & DEid & "&MPT=" & prntid & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACR & "&MID=" & strMnuID & "&SCR=" & strScrId & "&MPT=" & strMnPgPth & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & Acrid & "&MID=" & trnref & "&SCR=" & DEid & "&MPT=" & prntid, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACR & "&MID=" & strMnuID & "&SCR=" & strScrId & "&MPT=" & strMnPgPth, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action, True)
@@ -236,14 +235,14 @@ Partial Public Class UL_CashClosure_Add
                     If FnRtnColValue("evOprtnTag") = "V" Then
                         ' Approval from view mode redirects. Outside view mode the tag is set
                         ' before ProcApprovalAction runs.
-                        Session.Add(DEid + "CALLED", "A")
+                        Session.Add(strScrId + "CALLED", "A")
                         FnChangeColValues("evOprtnTag", Action, False)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If (IsChildPage = True) Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & Acrid & "&MID=" & trnref & "&SCR=" & DEid & "&MPT=" & prntid & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACR & "&MID=" & strMnuID & "&SCR=" & strScrId & "&MPT=" & strMnPgPth & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & Acrid & "&MID=" & trnref & "&SCR=" & DEid & "&MPT=" & prntid, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACR & "&MID=" & strMnuID & "&SCR=" & strScrId & "&MPT=" & strMnPgPth, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action, False)
@@ -259,14 +258,14 @@ Partial Public Class UL_CashClosure_Add
                     If FnRtnColValue("evOprtnTag") = "V" Then
                         ' Reject from view mode redirects. Outside view mode it calls
                         ' ProcRejectAction.
-                        Session.Add(DEid + "CALLED", "R")
+                        Session.Add(strScrId + "CALLED", "R")
                         FnChangeColValues("evOprtnTag", Action, False)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If (IsChildPage = True) Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & Acrid & "&MID=" & trnref & "&SCR=" & DEid & "&MPT=" & prntid & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACR & "&MID=" & strMnuID & "&SCR=" & strScrId & "&MPT=" & strMnPgPth & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & Acrid & "&MID=" & trnref & "&SCR=" & DEid & "&MPT=" & prntid, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACR & "&MID=" & strMnuID & "&SCR=" & strScrId & "&MPT=" & strMnPgPth, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action, False)
@@ -280,14 +279,14 @@ Partial Public Class UL_CashClosure_Add
                     End If
                     ' Confirmation Message Call
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(DEid + "CALLED", "L")
+                        Session.Add(strScrId + "CALLED", "L")
                         FnChangeColValues("evOprtnTag", Action, False)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If (IsChildPage = True) Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & Acrid & "&MID=" & trnref & "&SCR=" & DEid & "&MPT=" & prntid & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACR & "&MID=" & strMnuID & "&SCR=" & strScrId & "&MPT=" & strMnPgPth & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & Acrid & "&MID=" & trnref & "&SCR=" & DEid & "&MPT=" & prntid, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACR & "&MID=" & strMnuID & "&SCR=" & strScrId & "&MPT=" & strMnPgPth, False)
                         End If
                     Else
                         ' Clear is the only action whose non-view branch leaves the operation tag
@@ -312,14 +311,14 @@ Partial Public Class UL_CashClosure_Add
                     If FnRtnColValue("evOprtnTag") = "V" Then
                         ' History from view mode redirects. Outside view mode it calls
                         ' ProcGetHistoryAction.
-                        Session.Add(DEid + "CALLED", "H")
+                        Session.Add(strScrId + "CALLED", "H")
                         FnChangeColValues("evOprtnTag", Action, False)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If (IsChildPage = True) Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & Acrid & "&MID=" & trnref & "&SCR=" & DEid & "&MPT=" & prntid & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACR & "&MID=" & strMnuID & "&SCR=" & strScrId & "&MPT=" & strMnPgPth & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & Acrid & "&MID=" & trnref & "&SCR=" & DEid & "&MPT=" & prntid, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACR & "&MID=" & strMnuID & "&SCR=" & strScrId & "&MPT=" & strMnPgPth, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action, False)
@@ -335,14 +334,14 @@ Partial Public Class UL_CashClosure_Add
                     If FnRtnColValue("evOprtnTag") = "V" Then
                         ' GetDraft from view mode redirects. Outside view mode it calls
                         ' ProcGetDraftAction.
-                        Session.Add(DEid + "CALLED", "G")
+                        Session.Add(strScrId + "CALLED", "G")
                         FnChangeColValues("evOprtnTag", Action, False)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If (IsChildPage = True) Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & Acrid & "&MID=" & trnref & "&SCR=" & DEid & "&MPT=" & prntid & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACR & "&MID=" & strMnuID & "&SCR=" & strScrId & "&MPT=" & strMnPgPth & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & Acrid & "&MID=" & trnref & "&SCR=" & DEid & "&MPT=" & prntid, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACR & "&MID=" & strMnuID & "&SCR=" & strScrId & "&MPT=" & strMnPgPth, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action, False)
@@ -360,14 +359,14 @@ Partial Public Class UL_CashClosure_Add
                     If FnRtnColValue("evOprtnTag") = "V" Then
                         ' GetUnauthorised from view mode redirects. Outside view mode it calls
                         ' ProcGetUnauthorised.
-                        Session.Add(DEid + "CALLED", "U")
+                        Session.Add(strScrId + "CALLED", "U")
                         FnChangeColValues("evOprtnTag", Action, False)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If (IsChildPage = True) Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & Acrid & "&MID=" & trnref & "&SCR=" & DEid & "&MPT=" & prntid & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACR & "&MID=" & strMnuID & "&SCR=" & strScrId & "&MPT=" & strMnPgPth & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & Acrid & "&MID=" & trnref & "&SCR=" & DEid & "&MPT=" & prntid, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACR & "&MID=" & strMnuID & "&SCR=" & strScrId & "&MPT=" & strMnPgPth, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action, False)
@@ -385,14 +384,14 @@ Partial Public Class UL_CashClosure_Add
                     If FnRtnColValue("evOprtnTag") = "V" Then
                         ' Execute from view mode redirects without restoring the tag. The restore
                         ' happens only in the non-view branch.
-                        Session.Add(DEid + "CALLED", "E")
+                        Session.Add(strScrId + "CALLED", "E")
                         FnChangeColValues("evOprtnTag", Action, False)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If (IsChildPage = True) Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & Acrid & "&MID=" & trnref & "&SCR=" & DEid & "&MPT=" & prntid & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACR & "&MID=" & strMnuID & "&SCR=" & strScrId & "&MPT=" & strMnPgPth & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & Acrid & "&MID=" & trnref & "&SCR=" & DEid & "&MPT=" & prntid, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACR & "&MID=" & strMnuID & "&SCR=" & strScrId & "&MPT=" & strMnPgPth, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action, False)

@@ -42,8 +42,7 @@ Partial Public Class UL_CashClosure_Add
 
             For intcnt = 0 To dsFlds.Tables("TBLOMTASK").Rows.Count - 1
                 datrow = dsFlds.Tables("TBLOMTASK").Rows(intcnt)
-                Dim strctrlID As String = ""
-                strctrlID = Trim(FnChkDBNull(datrow("CTLID"), "String"))
+                Dim strctrlID As String = Trim(FnChkDBNull(datrow("CTLID"), "String"))
                 Dim StrEnable As String = LCase(Trim(FnChkDBNull(datrow("ENABLE"), "String")))
                 Dim StrVisible As String = LCase(Trim(FnChkDBNull(datrow("VISIBLE"), "String")))
                 Dim StrReadOnly As String = LCase(Trim(FnChkDBNull(datrow("READONLY"), "String")))
@@ -140,7 +139,7 @@ Partial Public Class UL_CashClosure_Add
                 ' and Session("B") to "2".
                 Dim StrTempArry() As String = FnSplit(FnRtnColValue("evOMSessionValue"), ",")
                 Dim IntArryCnt As Integer = StrTempArry.Length - 1
-                Dim StrTempPrAc() As String = New String(2) {}
+                Dim StrTempPrAc() As String
                 Dim intcnt As Integer
                 For intcnt = 0 To IntArryCnt
                     ' Empty entries, entries with an empty key and entries with no "|" are
@@ -269,10 +268,10 @@ Partial Public Class UL_CashClosure_Add
         End Try
     End Function
 
-    Private Function FnFormDenomXML(ByVal strBOCtrl As TTBusnOptions, Optional ByVal strDenom As CyDenom = Nothing)
+    Private Function FnFormDenomXML(ByVal objBOCtrl As TTBusnOptions, Optional ByVal objDenom As CyDenom = Nothing)
         Try
-            Dim dsDenom As New DataSet()
-            Dim dsDenomGrpd As New DataSet()
+            Dim dsDenom As DataSet
+            Dim dsDenomGrpd As DataSet
             Dim dcDenomCol As DataColumnCollection
             Dim blnCpyPresent As Boolean
             Dim dblDenomAmt As Double
@@ -281,13 +280,13 @@ Partial Public Class UL_CashClosure_Add
             ' Does nothing unless denominations are required, a CyDenom is passed and the control
             ' has XML. Without a CyDenom, as at the call in ProcRetKeyFldValFrmSes, nothing is
             ' built.
-            If strBOCtrl.IsDenomReq = TTBusnOptions.TTYesNo.IsYes And Not IsNothing(strDenom) Then
-                If strBOCtrl.GetXML <> "" Then
+            If objBOCtrl.IsDenomReq = TTBusnOptions.TTYesNo.IsYes And Not IsNothing(objDenom) Then
+                If objBOCtrl.GetXML <> "" Then
                     dsDenomGrpd = New DataSet()
                     dsDenomGrpd.Tables.Add("Table")
                     dcDenomCol = dsDenomGrpd.Tables(0).Columns
                     dsDenomGrpd.Tables(0).TableName = "ITEMDET"
-                    Dim dblDenomGrpdRw As Integer = 0
+                    Dim intDenomGrpdRw As Integer = 0
                     dsDenomGrpd.DataSetName = "DenomDet"
                     With dcDenomCol
                         .Add("CyID", System.Type.GetType("System.String"))
@@ -297,7 +296,7 @@ Partial Public Class UL_CashClosure_Add
                     End With
                     dcDenomCol = Nothing
 
-                    dsDenom = objTdll.FnXMLToDS(strBOCtrl.GetXML)
+                    dsDenom = objTdll.FnXMLToDS(objBOCtrl.GetXML)
                     ' Sums TxnAmount per currency in the order rows arrive. For example, rows (USD
                     ' 100), (EUR 50), (USD 25) give two grouped rows: USD 125 and EUR 50. Each
                     ' grouped row keeps the Option of the first row seen for that currency as
@@ -319,17 +318,17 @@ Partial Public Class UL_CashClosure_Add
                             dblDenomAmt = CDbl(dsDenom.Tables(0).Rows(Denomintcnt).Item("TxnAmount"))
                         End If
                         ' A currency not yet grouped gets a new row. Rows are only added here, so
-                        ' dblDenomGrpdRw always equals the index of the row just added.
+                        ' intDenomGrpdRw always equals the index of the row just added.
                         If Not blnCpyPresent Then
                             datrow = dsDenomGrpd.Tables(0).NewRow
                             dsDenomGrpd.Tables(0).Rows.Add(datrow)
-                            With dsDenomGrpd.Tables(0).Rows(dblDenomGrpdRw)
+                            With dsDenomGrpd.Tables(0).Rows(intDenomGrpdRw)
                                 .Item("CyID") = dsDenom.Tables(0).Rows(Denomintcnt).Item("CyID")
                                 .Item("Amount") = dblDenomAmt
                                 .Item("DenAmt") = "0"
                                 .Item("TxnType") = dsDenom.Tables(0).Rows(Denomintcnt).Item("Option")
                             End With
-                            dblDenomGrpdRw = dblDenomGrpdRw + 1
+                            intDenomGrpdRw = intDenomGrpdRw + 1
                         Else
                             ' A repeated currency adds this row's TxnAmount to the stored Amount,
                             ' and DenAmt goes back to "0".
@@ -342,7 +341,7 @@ Partial Public Class UL_CashClosure_Add
                         End If
                     Next
                     ' The grouped rows go out as attribute-format XML under DenomDet/ITEMDET.
-                    strDenom.DenomDet = objTdll.FnXMLInAttrFrmt(dsDenomGrpd)
+                    objDenom.DenomDet = objTdll.FnXMLInAttrFrmt(dsDenomGrpd)
                 End If
             End If
 
@@ -372,22 +371,21 @@ Partial Public Class UL_CashClosure_Add
             For intCnt = 3 To IntArryCnt
                 Select Case intCnt
                     Case 3
-                        HDNOprBrID.Value = StrArry(3).ToString()
+                        HDNOprBrID.Value = StrArry(3)
                     Case 4
-                        FnSetBlnValue(CHKChkForIDH, StrArry(4).ToString())
+                        FnSetBlnValue(CHKChkForIDH, StrArry(4))
                     Case 5
                     Case 6
-                        HDNOprID.Value = StrArry(6).ToString()
+                        HDNOprID.Value = StrArry(6)
                     Case 7
-                        LBLBusnDt.Text = StrArry(7).ToString()
+                        LBLBusnDt.Text = StrArry(7)
                     Case 8
-                        CType(TTNInsGrpID, TextBox).Text = StrArry(8).ToString()
+                        TTNInsGrpID.Text = StrArry(8)
                 End Select
             Next
 
-            dsRetChksmry = New DataSet()
-            Dim strBSFn(2) As String
-            strBSFn = objOMan.Fn_CSH_sCSelCSHRID(LBLBusnDt.Text, CType(TTNInsGrpID, TextBox).Text, HDNOprBrID.Value, HDNOprID.Value)
+            Dim strBSFn() As String
+            strBSFn = objOMan.Fn_CSH_sCSelCSHRID(LBLBusnDt.Text, TTNInsGrpID.Text, HDNOprBrID.Value, HDNOprID.Value)
             dsRetChksmry = objTdll.FnXMLToDS(strBSFn(1))
             CBOCshrID.ClearSelection()
             ' Selects the first cell of the first returned row. The call throws if that cashier is
@@ -461,17 +459,17 @@ Partial Public Class UL_CashClosure_Add
 
     Public Function FnSaveValues()
         Try
-            Dim StrError(2) As String
+            Dim StrRtnVal() As String
             ' Control values go into the dataset before the XML request is built, so the request
             ' carries what is on screen.
             FnAssignToDataset()
             FnChangeColValues("evDateTime", Format(Now.Date, Global_asax.DateFormat) & "  " & Now.TimeOfDay.ToString, False)
-            StrError = objOMan.FnSetToDB(objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg), blnAllowOverride)
+            StrRtnVal = objOMan.FnSetToDB(objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg), blnAllowOverride)
             ' Element 1 of the reply is loaded back into ColnEntVar and dsFlds before the task
             ' runs. Element 0 is returned to the caller.
-            objXmlMsg.FuncGetXMLString(StrError(1), ColnEntVar, dsFlds, StrRtnErrMsg, StrDetXmlSchema)
+            objXmlMsg.FuncGetXMLString(StrRtnVal(1), ColnEntVar, dsFlds, StrRtnErrMsg, StrDetXmlSchema)
             FnExecuteTask(False) 'Execute Task
-            Return StrError(0)
+            Return StrRtnVal(0)
         Catch
             Throw
         End Try
@@ -479,13 +477,13 @@ Partial Public Class UL_CashClosure_Add
 
     Public Function FnRetValues() As String
         Try
-            Dim StrError(2) As String
+            Dim StrRtnVal() As String
             FnAssignToDataset()
             FnChangeColValues("evDateTime", Format(Now.Date, Global_asax.DateFormat) & "  " & Now.TimeOfDay.ToString, False)
-            StrError = objOMan.FnFetchFrmDB(objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg), blnAllowOverride)
-            objXmlMsg.FuncGetXMLString(StrError(1), ColnEntVar, dsFlds, StrRtnErrMsg, StrDetXmlSchema)
+            StrRtnVal = objOMan.FnFetchFrmDB(objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg), blnAllowOverride)
+            objXmlMsg.FuncGetXMLString(StrRtnVal(1), ColnEntVar, dsFlds, StrRtnErrMsg, StrDetXmlSchema)
             FnExecuteTask(False) 'Execute Task
-            Return StrError(0)
+            Return StrRtnVal(0)
         Catch
             Throw
         End Try
@@ -493,15 +491,15 @@ Partial Public Class UL_CashClosure_Add
 
     Public Function FnGetUnauthorised() As String
         Try
-            Dim StrError(2) As String
+            Dim StrRtnVal() As String
             FnAssignToDataset()
             FnChangeColValues("evDateTime", Format(Now.Date, Global_asax.DateFormat) & "  " & Now.TimeOfDay.ToString, False)
             ' Same call as FnRetValues. Which records come back depends only on what ColnEntVar
             ' and dsFlds already hold.
-            StrError = objOMan.FnFetchFrmDB(objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg), blnAllowOverride)
-            objXmlMsg.FuncGetXMLString(StrError(1), ColnEntVar, dsFlds, StrRtnErrMsg, StrDetXmlSchema)
+            StrRtnVal = objOMan.FnFetchFrmDB(objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg), blnAllowOverride)
+            objXmlMsg.FuncGetXMLString(StrRtnVal(1), ColnEntVar, dsFlds, StrRtnErrMsg, StrDetXmlSchema)
             FnExecuteTask(False) 'Execute Task
-            Return StrError(0)
+            Return StrRtnVal(0)
         Catch
             Throw
         End Try
@@ -509,13 +507,13 @@ Partial Public Class UL_CashClosure_Add
 
     Public Function FnGetHistoryValues() As String
         Try
-            Dim StrError(2) As String
+            Dim StrRtnVal() As String
             FnAssignToDataset()
             FnChangeColValues("evDateTime", Format(Now.Date, Global_asax.DateFormat) & "  " & Now.TimeOfDay.ToString, False)
-            StrError = objOMan.FnFetchFrmDB(objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg), blnAllowOverride)
-            objXmlMsg.FuncGetXMLString(StrError(1), ColnEntVar, dsFlds, StrRtnErrMsg, StrDetXmlSchema)
+            StrRtnVal = objOMan.FnFetchFrmDB(objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg), blnAllowOverride)
+            objXmlMsg.FuncGetXMLString(StrRtnVal(1), ColnEntVar, dsFlds, StrRtnErrMsg, StrDetXmlSchema)
             FnExecuteTask(False) 'Execute Task
-            Return StrError(0)
+            Return StrRtnVal(0)
         Catch
             Throw
         End Try
@@ -523,13 +521,13 @@ Partial Public Class UL_CashClosure_Add
 
     Public Function FnGetDraftValues() As String
         Try
-            Dim StrError(2) As String
+            Dim StrRtnVal() As String
             FnAssignToDataset()
             FnChangeColValues("evDateTime", Format(Now.Date, Global_asax.DateFormat) & "  " & Now.TimeOfDay.ToString, False)
-            StrError = objOMan.FnFetchFrmDB(objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg), blnAllowOverride)
-            objXmlMsg.FuncGetXMLString(StrError(1), ColnEntVar, dsFlds, StrRtnErrMsg, StrDetXmlSchema)
+            StrRtnVal = objOMan.FnFetchFrmDB(objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg), blnAllowOverride)
+            objXmlMsg.FuncGetXMLString(StrRtnVal(1), ColnEntVar, dsFlds, StrRtnErrMsg, StrDetXmlSchema)
             FnExecuteTask(False) 'Execute Task
-            Return StrError(0)
+            Return StrRtnVal(0)
         Catch
             Throw
         End Try
@@ -537,14 +535,14 @@ Partial Public Class UL_CashClosure_Add
 
     Public Function FnDeleteValues() As String
         Try
-            Dim StrError(2) As String
+            Dim StrRtnVal() As String
             FnAssignToDataset()
             FnChangeColValues("evDateTime", Format(Now.Date, Global_asax.DateFormat) & "  " & Now.TimeOfDay.ToString, False)
             ' Unlike save and fetch, delete passes no override flag.
-            StrError = objOMan.FnDeleteFrmDB(objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg))
-            objXmlMsg.FuncGetXMLString(StrError(1), ColnEntVar, dsFlds, StrRtnErrMsg, StrDetXmlSchema)
+            StrRtnVal = objOMan.FnDeleteFrmDB(objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg))
+            objXmlMsg.FuncGetXMLString(StrRtnVal(1), ColnEntVar, dsFlds, StrRtnErrMsg, StrDetXmlSchema)
             FnExecuteTask(False) 'Execute Task
-            Return StrError(0)
+            Return StrRtnVal(0)
         Catch
             Throw
         End Try
