@@ -94,12 +94,10 @@ Public Class OM_CSHInstLdgr
     <WebMethod(True)> _
     Public Function FnBtnCloseForAJAX(ByVal evScrId As String, ByVal StrMnuId As String, ByVal evUsrId As String, ByVal evJobRole As String)
         Try
-            Dim dsMenu As New DataSet
+            Dim dsMenu As DataSet
             Dim objmnu As New OM_MainPage
-            Dim Strresult As String
             dsMenu = objmnu.FnGetTopMenuDetl(evScrId & evUsrId & (Now.TimeOfDay.ToString), StrMnuId, evUsrId, evJobRole)
-            Strresult = dsMenu.GetXml
-            Return Strresult
+            Return dsMenu.GetXml
         Catch ex As Exception
             WELNONOFRW.FRW.TTErrorHandler.ExceptionManager.Publish(ex)
             Return "<CatchMsg>" & ex.Message & "</CatchMsg>"
@@ -294,16 +292,16 @@ Public Class OM_CSHInstLdgr
                                            & "<td  class = 'TDValueAdd' width='80%'><input name='" & ActionName & ":TXT" & BusnsOprsLblLst & "' type='text' maxlength='15' id='" & ActionName & "_TXT" & BusnsOprsLblLst & "' class='textfocusout' onfocus='fnOnFocusTTBsn(this,event);' onblur=""fnOnLostFocus(this,'F',event);"" onkeypress=""fnNumkeypress(this,2,1,1000000000000,'Y',event);"" onpropertychange=""fnNumonly(this,'N',event);"" /></td>" & vbCrLf _
                                            & "</tr>" & vbCrLf
 
-                            TotColumns = CStr(TotColumns) & BusnsOprsLbl & ":200px:Right:" & BusnsOprsLblLst & ","
-                            BOCtrlLst = CStr(BOCtrlLst) & ActionName & "_TXT" & BusnsOprsLblLst & ","
+                            TotColumns = TotColumns & BusnsOprsLbl & ":200px:Right:" & BusnsOprsLblLst & ","
+                            BOCtrlLst = BOCtrlLst & ActionName & "_TXT" & BusnsOprsLblLst & ","
 
                             If FetchFlds = "" Then
 
-                                FetchFlds = ActionName & "_TXTTxnAmount.TxnAmount:" & ActionName & "_TXT" & CStr(BusnsOprsLblLst) & "." & CStr(BusnsOprsLblLst) & ":"
+                                FetchFlds = ActionName & "_TXTTxnAmount.TxnAmount:" & ActionName & "_TXT" & BusnsOprsLblLst & "." & BusnsOprsLblLst & ":"
 
                             Else
 
-                                FetchFlds = FetchFlds & ActionName & "_TXT" & CStr(BusnsOprsLblLst) & "." & CStr(BusnsOprsLblLst) & ":"
+                                FetchFlds = FetchFlds & ActionName & "_TXT" & BusnsOprsLblLst & "." & BusnsOprsLblLst & ":"
 
                             End If
 
@@ -584,19 +582,19 @@ Public Class OM_CSHInstLdgr
                                        & "<td  class = 'TDValueAdd' width='80%'><input name='" & ActionName & ":TXT" & BusnsOprsLblLst & "' type='text' maxlength='15' id='" & ActionName & "_TXT" & BusnsOprsLblLst & "' class='textfocusout' onfocus='fnOnFocusTTBsn(this,event);' onblur=""fnOnLostFocus(this,'F',event);"" onkeypress=""fnNumkeypress(this,2,1,1000000000000,'Y',event);"" onpropertychange=""fnNumonly(this,'N',event);"" /></td>" & vbCrLf _
                                        & "</tr>" & vbCrLf
 
-                        TotColumns = CStr(TotColumns) & BusnsOprsLbl & ":200px:Right:" & _
+                        TotColumns = TotColumns & BusnsOprsLbl & ":200px:Right:" & _
                                      BusnsOprsLblLst & ","
-                        BOCtrlLst = CStr(BOCtrlLst) & ActionName & "_TXT" & BusnsOprsLblLst & ","
+                        BOCtrlLst = BOCtrlLst & ActionName & "_TXT" & BusnsOprsLblLst & ","
 
                         If FetchFlds = "" Then
 
                             FetchFlds = ActionName & "_TXTTxnAmount.TxnAmount:" & ActionName & "_TXT" & _
-                                             CStr(BusnsOprsLblLst) & "." & CStr(BusnsOprsLblLst) & ":"
+                                             BusnsOprsLblLst & "." & BusnsOprsLblLst & ":"
 
                         Else
 
                             FetchFlds = FetchFlds & ActionName & "_TXT" & _
-                                               CStr(BusnsOprsLblLst) & "." & CStr(BusnsOprsLblLst) & ":"
+                                               BusnsOprsLblLst & "." & BusnsOprsLblLst & ":"
 
                         End If
 
@@ -787,7 +785,7 @@ Public Class OM_CSHInstLdgr
 
         Dim i As Integer
         Dim UbColl As Integer
-        Dim temp As Object
+        Dim OldVal As Object
 
         Try
 
@@ -795,15 +793,15 @@ Public Class OM_CSHInstLdgr
 
             For i = 0 To UbColl
                 If ColnEntVar(i).Item("NAME") = ItemName Then
-                    temp = ColnEntVar(i).Item("INNERTEXT")
+                    OldVal = ColnEntVar(i).Item("INNERTEXT")
 
                     ColnEntVar(i).Remove("INNERTEXT")
                     If Append Then
 
-                        If Len(temp) > 1 Then
-                            ColnEntVar(i).Add(Left(temp, 1) + ItemValue, "INNERTEXT", Nothing, Nothing)
+                        If Len(OldVal) > 1 Then
+                            ColnEntVar(i).Add(Left(OldVal, 1) + ItemValue, "INNERTEXT", Nothing, Nothing)
                         Else
-                            ColnEntVar(i).Add(temp + ItemValue, "INNERTEXT", Nothing, Nothing)
+                            ColnEntVar(i).Add(OldVal + ItemValue, "INNERTEXT", Nothing, Nothing)
                         End If
 
                     Else

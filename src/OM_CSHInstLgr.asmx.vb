@@ -44,16 +44,16 @@ Public Class OM_CSHInstLdgr_can
         Try
             Dim objAJAX As New WELNONO.DAL_WELNONO.clsWELNONO
             Dim strReturnVal As String
-            Dim Branch As New Collection
+            Dim colGetItVals As New Collection
             Dim SBranch As String
             Dim strSeperator As String
             strSeperator = ","
-            strReturnVal = objAJAX.FnGetItCommonForAJAX(strGetItVal, ScreenID, evUsrId, evJobRole, Branch, strSeperator)
-            If Not IsNothing(Branch) Then
-                Session.Item(Branch.Item("ScreenId") & "CALLED") = Branch.Item("ScrAcronym") + strSeperator
-                Session.Item(Branch.Item("ScreenId") & "CALLED") += Branch.Item("ScrType") + strSeperator
-                Session.Item(Branch.Item("ScreenId") & "CALLED") += Branch.Item("Mode") + strSeperator
-                Session.Item(Branch.Item("ScreenId") & "CALLED") += Branch.Item("KeyFields")
+            strReturnVal = objAJAX.FnGetItCommonForAJAX(strGetItVal, ScreenID, evUsrId, evJobRole, colGetItVals, strSeperator)
+            If Not IsNothing(colGetItVals) Then
+                Session.Item(colGetItVals.Item("ScreenId") & "CALLED") = colGetItVals.Item("ScrAcronym") + strSeperator
+                Session.Item(colGetItVals.Item("ScreenId") & "CALLED") += colGetItVals.Item("ScrType") + strSeperator
+                Session.Item(colGetItVals.Item("ScreenId") & "CALLED") += colGetItVals.Item("Mode") + strSeperator
+                Session.Item(colGetItVals.Item("ScreenId") & "CALLED") += colGetItVals.Item("KeyFields")
             End If
             Return strReturnVal
         Catch objExp As Exception
@@ -65,12 +65,10 @@ Public Class OM_CSHInstLdgr_can
     <System.Web.Services.WebMethod(EnableSession:=True)> _
 Public Function FnBtnCloseForAJAX(ByVal evScrId As String, ByVal StrMnuId As String, ByVal evUsrId As String, ByVal evJobRole As String) As Object
         Try
-            Dim DsTopDet As New DataSet
+            Dim DsTopDet As DataSet
             Dim objTopDet As New OM_MainPage
-            Dim strTopDet As String
             DsTopDet = objTopDet.FnGetTopMenuDetl(evScrId + evUsrId + Now.TimeOfDay.ToString, StrMnuId, evUsrId, evJobRole)
-            strTopDet = DsTopDet.GetXml
-            Return strTopDet
+            Return DsTopDet.GetXml
         Catch objExp As Exception
             WELNONOFRW.FRW.TTErrorHandler.ExceptionManager.Publish(objExp)
             Return "<CatchMsg>" + objExp.Message + "</CatchMsg>"
@@ -85,14 +83,14 @@ Public Function FnBtnCloseForAJAX(ByVal evScrId As String, ByVal StrMnuId As Str
             Dim dsGetXML As DataSet
             Dim dsSelGridXML As DataSet
             Dim dsGetGridXMl As New DataSet
-            Dim strTxtBOBnKAcc As String
-            Dim strTxtBOtxt As String
+            Dim strBOGrdCols As String
+            Dim strBOGrdXML As String
             Dim strActionValueDet As String
-            Dim ChkStr As String = ""
+            Dim strDynCtrlXML As String = ""
             Dim strevScrId As String
             Dim BusiColStr As String
             Dim BusiColTxtStr As String
-            Dim strTxnAmount As String
+            Dim strFetchFlds As String
             Dim StrColstr As String
 
             objXMLMsg.FuncGetXMLString(XMLString, ColnEntVar, dsFlds, strerrmsg)
@@ -100,7 +98,6 @@ Public Function FnBtnCloseForAJAX(ByVal evScrId As String, ByVal StrMnuId As Str
             strevScrId = objBnkSysGen.FnRtnEntColValue(ColnEntVar, "evScrId")
             Dim ArrMnuVal() As String
             If strevMnuId = "HM4" Then
-                ArrMnuVal = New String(1) {}
                 ArrMnuVal = dsFlds.Tables("CSH_tInstLdgrHdr").Rows(0)("CVType").Split(",")
                 If ArrMnuVal.Length > 1 Then
                     strevMnuId = ArrMnuVal(0)
@@ -151,7 +148,7 @@ Public Function FnBtnCloseForAJAX(ByVal evScrId As String, ByVal StrMnuId As Str
             strXmlmsg = ObjOM.FnCallFrmUIEvent(objXMLMsg.FuncSetXMLString(ColnEntVar, dsFlds, strerrmsg), ctrlname, eventname)
 
             objXMLMsg.FuncGetXMLString(strXmlmsg(1), ColnEntVar, dsFlds, strerrmsg, StrDetXmlSchema)
-            Dim StrBoGridXml As String
+            Dim strCtrlXML As String
             dsFlds.Tables("TBLCONTROL").Rows(0)("BOXML") = Replace(dsFlds.Tables("TBLCONTROL").Rows(0)("BOXML"), "</NewDataSet>|<NewDataSet>", "")
             If ctrlname = "btnAddToGRDOprtnDet" Then
 
@@ -191,9 +188,9 @@ Public Function FnBtnCloseForAJAX(ByVal evScrId As String, ByVal StrMnuId As Str
                 dsGetGridXMl = objBusnsOpts.Fn_SAM_sGetGridXML("BOPT_" + Session.SessionID, strevOprId, strevMnuId)
                 If Not dsGetGridXMl.Tables.Count = 0 Then
                     If Not dsGetGridXMl.Tables(0).Rows.Count = 0 Then
-                        strTxtBOtxt = "<NewDataSet>" & dsGetGridXMl.Tables(0).Rows(0)("XMLDet1") & "  " & dsGetGridXMl.Tables(0).Rows(0)("XMLDet2") & "  " & dsGetGridXMl.Tables(0).Rows(0)("XMLDet3") & "</NewDataSet>"
+                        strBOGrdXML = "<NewDataSet>" & dsGetGridXMl.Tables(0).Rows(0)("XMLDet1") & "  " & dsGetGridXMl.Tables(0).Rows(0)("XMLDet2") & "  " & dsGetGridXMl.Tables(0).Rows(0)("XMLDet3") & "</NewDataSet>"
                         dsXMLStr = objBusnsOpts.Fn_SAM_sSelOprsOptions("BOPT_" + Session.SessionID, strevOprId)
-                        StrBoGridXml = "#" + strBOGrdTbl + "_" & dsGetGridXMl.Tables(0).Rows(0)("XMLID")
+                        strCtrlXML = "#" + strBOGrdTbl + "_" & dsGetGridXMl.Tables(0).Rows(0)("XMLID")
                         Dim BusnStr As String
                         Dim BusCapVal As String
                         Dim BusCapStr As String
@@ -201,30 +198,30 @@ Public Function FnBtnCloseForAJAX(ByVal evScrId As String, ByVal StrMnuId As Str
                         For Ctr As Integer = 0 To dsXMLStr.Tables(0).Rows.Count - 1
                             BusnStr = dsXMLStr.Tables(0).Rows(Ctr)("GLHeadName")
                             BusCapVal = BusnStr.Replace("_", " ")
-                            ChkStr += "<tr id='" + strBOGrdTbl + "_TR" & Ctr & "'>" + vbCrLf
-                            ChkStr += "<td class = 'TDNameAdd' width='20%' ><span id='" + strBOGrdTbl + "_LBL" + BusnStr + "' class='mandatorylabel'>" + BusCapVal + "</span></td>" + vbCrLf
-                            ChkStr += "<td  class = 'TDValueAdd' width='80%'><input name='" + strBOGrdTbl + ":TXT" + BusnStr + "' type='text' maxlength='15' id='" + strBOGrdTbl + "_TXT" + BusnStr + "' class='textfocusout' onfocus='fnOnFocusTTBsn(this,event);' onblur=""fnOnLostFocus(this,'F',event);"" onkeypress=""fnNumkeypress(this,2,1,1000000000000,'Y',event);"" onpropertychange=""fnNumonly(this,'N',event);"" /></td>" + vbCrLf
-                            ChkStr += "</tr>" + vbCrLf
+                            strDynCtrlXML += "<tr id='" + strBOGrdTbl + "_TR" & Ctr & "'>" + vbCrLf
+                            strDynCtrlXML += "<td class = 'TDNameAdd' width='20%' ><span id='" + strBOGrdTbl + "_LBL" + BusnStr + "' class='mandatorylabel'>" + BusCapVal + "</span></td>" + vbCrLf
+                            strDynCtrlXML += "<td  class = 'TDValueAdd' width='80%'><input name='" + strBOGrdTbl + ":TXT" + BusnStr + "' type='text' maxlength='15' id='" + strBOGrdTbl + "_TXT" + BusnStr + "' class='textfocusout' onfocus='fnOnFocusTTBsn(this,event);' onblur=""fnOnLostFocus(this,'F',event);"" onkeypress=""fnNumkeypress(this,2,1,1000000000000,'Y',event);"" onpropertychange=""fnNumonly(this,'N',event);"" /></td>" + vbCrLf
+                            strDynCtrlXML += "</tr>" + vbCrLf
                             BusiColStr += BusCapVal + ":200px:Right:" + BusnStr + ","
                             BusiColTxtStr += strBOGrdTbl + "_TXT" + BusnStr + ","
-                            If strTxnAmount = "" Then
-                                strTxnAmount = strBOGrdTbl + "_TXTTxnAmount.TxnAmount:" + strBOGrdTbl + "_TXT" + BusnStr + "." + BusnStr + ":"
+                            If strFetchFlds = "" Then
+                                strFetchFlds = strBOGrdTbl + "_TXTTxnAmount.TxnAmount:" + strBOGrdTbl + "_TXT" + BusnStr + "." + BusnStr + ":"
                             Else
-                                strTxnAmount += strBOGrdTbl + "_TXT" + BusnStr + "." + BusnStr + ":"
+                                strFetchFlds += strBOGrdTbl + "_TXT" + BusnStr + "." + BusnStr + ":"
                             End If
                         Next
                         If BusiColTxtStr <> "" Then BusiColTxtStr = BusiColTxtStr.Remove(BusiColTxtStr.Length - 1, 1)
-                        ChkStr = "<table id='TTBCSHBusnsAct_CtrlTable' class='THeading' width='100%' border='0'>" + vbCrLf + ChkStr + vbCrLf + "</table>"
+                        strDynCtrlXML = "<table id='TTBCSHBusnsAct_CtrlTable' class='THeading' width='100%' border='0'>" + vbCrLf + strDynCtrlXML + vbCrLf + "</table>"
 
                         StrColstr = objBusnsOpts.Fn_BuildClmStr(dsFlds.Tables("TBLCONTROL").Rows(0)("BusnColumns")) + BusiColStr
                         StrColstr = "Option:100px:Left:HeadName," + StrColstr + "TxnAmount:200px:Right:TxnAmount"
-                        strTxtBOBnKAcc = objBusnsOpts.Fn_BOCtrlXML("TTBCSHBusnsAct_GrdTrans", StrColstr, StrBoGridXml)
+                        strBOGrdCols = objBusnsOpts.Fn_BOCtrlXML("TTBCSHBusnsAct_GrdTrans", StrColstr, strCtrlXML)
 
-                        dsFlds.Tables("TBLCONTROL").Rows(0)("BOGrdXML") = strTxtBOtxt
+                        dsFlds.Tables("TBLCONTROL").Rows(0)("BOGrdXML") = strBOGrdXML
                         dsFlds.Tables("TBLCONTROL").Rows(0)("BOTotXML") = BusiColTxtStr
-                        dsFlds.Tables("TBLCONTROL").Rows(0)("BOGrdCols") = strTxtBOBnKAcc
-                        dsFlds.Tables("TBLCONTROL").Rows(0)("BODynCtrlXML") = ChkStr
-                        dsFlds.Tables("TBLCONTROL").Rows(0)("BODynXML") = strTxnAmount
+                        dsFlds.Tables("TBLCONTROL").Rows(0)("BOGrdCols") = strBOGrdCols
+                        dsFlds.Tables("TBLCONTROL").Rows(0)("BODynCtrlXML") = strDynCtrlXML
+                        dsFlds.Tables("TBLCONTROL").Rows(0)("BODynXML") = strFetchFlds
                     End If
                 End If
                 If Session(strevScrId & "EntColl") Is Nothing Then
@@ -242,9 +239,7 @@ Public Function FnBtnCloseForAJAX(ByVal evScrId As String, ByVal StrMnuId As Str
 
 
             ' ''Event Call Method End Here
-            Dim StrXMLString As String
-            StrXMLString = objXMLMsg.FuncSetXMLString(ColnEntVar, dsFlds, strerrmsg)
-            Return StrXMLString & "<ErrStatus>" & strXmlmsg(0) & "</ErrStatus>"
+            Return objXMLMsg.FuncSetXMLString(ColnEntVar, dsFlds, strerrmsg) & "<ErrStatus>" & strXmlmsg(0) & "</ErrStatus>"
         Catch objExp As Exception
             WELNONOFRW.FRW.TTErrorHandler.ExceptionManager.Publish(objExp)
             Return "<CatchMsg>" & objExp.Message & "</CatchMsg>"
@@ -295,9 +290,7 @@ Public Function FnBtnCloseForAJAX(ByVal evScrId As String, ByVal StrMnuId As Str
             objXMLMsg.FuncGetXMLString(strXmlmsg(1), ColnEntVar, dsFlds, strerrmsg, StrDetXmlSchema)
 
             If Not strXmlmsg(0) = "-1" Then
-                Dim StrXMLString As String
-                StrXMLString = objXMLMsg.FuncSetXMLString(ColnEntVar, dsFlds, strerrmsg)
-                Return StrXMLString & "<ErrStatus>" & strXmlmsg(0) & "</ErrStatus>"
+                Return objXMLMsg.FuncSetXMLString(ColnEntVar, dsFlds, strerrmsg) & "<ErrStatus>" & strXmlmsg(0) & "</ErrStatus>"
             Else
                 FnChangeColValues("evRecStatus", "")
                 FnChangeColValues("evRecModifiedStatus", "")
@@ -305,8 +298,6 @@ Public Function FnBtnCloseForAJAX(ByVal evScrId As String, ByVal StrMnuId As Str
                 FnChangeColValues("evModifiedDate", "")
                 FnChangeColValues("evTaskName", "")
                 FnChangeColValues("evOprtnTag", "Z")
-                Dim StrCultQuery As String
-                StrCultQuery = "en-US"
                 Dim StrXMLString As String
                 StrXMLString = objXMLMsg.FuncSetXMLString(ColnEntVar, dsFlds, strerrmsg)
                 Session.Remove(strevScrId & "Dsflds")
@@ -386,27 +377,25 @@ Public Function FnBtnCloseForAJAX(ByVal evScrId As String, ByVal StrMnuId As Str
             End If
 
             If Not strXmlmsg(0) = "-1" Then
-                Dim StrXMLString As String
-                StrXMLString = objXMLMsg.FuncSetXMLString(ColnEntVar, dsFlds, strerrmsg)
-                Return StrXMLString & "<ErrStatus>" & strXmlmsg(0) & "</ErrStatus>"
+                Return objXMLMsg.FuncSetXMLString(ColnEntVar, dsFlds, strerrmsg) & "<ErrStatus>" & strXmlmsg(0) & "</ErrStatus>"
             End If
-            Dim StrBoGridXml As String
-            Dim strTxtBOBnKAcc As String
-            Dim strTxtBOtxt As String
+            Dim strCtrlXML As String
+            Dim strBOGrdCols As String
+            Dim strBOGrdXML As String
             Dim strActionValueDet As String
-            Dim ChkStr As String = ""
+            Dim strDynCtrlXML As String = ""
             Dim BusiColStr As String
             Dim BusiColTxtStr As String
-            Dim strTxnAmount As String
+            Dim strFetchFlds As String
             Dim StrColstr As String
             strevOprID = dsFlds.Tables("CSH_tInstLdgrHdr").Rows(0)("OprID")
             EvMnuId = objBnkSysGen.FnRtnEntColValue(ColnEntVar, "evMnuId")
             dsGetGridXMl = objBusnsOpts.Fn_SAM_sGetGridXML("BOPT_" + Session.SessionID, strevOprID, EvMnuId)
             If Not dsGetGridXMl.Tables.Count = 0 Then
                 If Not dsGetGridXMl.Tables(0).Rows.Count = 0 Then
-                    strTxtBOtxt = "<NewDataSet>" & dsGetGridXMl.Tables(0).Rows(0)("XMLDet1") & "  " & dsGetGridXMl.Tables(0).Rows(0)("XMLDet2") & "  " & dsGetGridXMl.Tables(0).Rows(0)("XMLDet3") & "</NewDataSet>"
+                    strBOGrdXML = "<NewDataSet>" & dsGetGridXMl.Tables(0).Rows(0)("XMLDet1") & "  " & dsGetGridXMl.Tables(0).Rows(0)("XMLDet2") & "  " & dsGetGridXMl.Tables(0).Rows(0)("XMLDet3") & "</NewDataSet>"
                     dsGetXML = objBusnsOpts.Fn_SAM_sSelOprsOptions("BOPT_" + Session.SessionID, strevOprID)
-                    StrBoGridXml = "#" + strBOGrdTbl + "_" & dsGetGridXMl.Tables(0).Rows(0)("XMLID")
+                    strCtrlXML = "#" + strBOGrdTbl + "_" & dsGetGridXMl.Tables(0).Rows(0)("XMLID")
                     Dim BusnStr As String
                     Dim BusCapVal As String
                     Dim BusCapStr As String
@@ -414,30 +403,30 @@ Public Function FnBtnCloseForAJAX(ByVal evScrId As String, ByVal StrMnuId As Str
                     For Ctr As Integer = 0 To dsGetXML.Tables(0).Rows.Count - 1
                         BusnStr = dsGetXML.Tables(0).Rows(Ctr)("GLHeadName")
                         BusCapVal = BusnStr.Replace("_", " ")
-                        ChkStr += "<tr id='" + strBOGrdTbl + "_TR" & Ctr & "'>" + vbCrLf
-                        ChkStr += "<td class = 'TDNameAdd' width='20%' ><span id='" + strBOGrdTbl + "_LBL" + BusnStr + "' class='mandatorylabel'>" + BusCapVal + "</span></td>" + vbCrLf
-                        ChkStr += "<td  class = 'TDValueAdd' width='80%'><input name='" + strBOGrdTbl + ":TXT" + BusnStr + "' type='text' maxlength='15' id='" + strBOGrdTbl + "_TXT" + BusnStr + "' class='textfocusout' onfocus='fnOnFocusTTBsn(this,event);' onblur=""fnOnLostFocus(this,'F',event);"" onkeypress=""fnNumkeypress(this,2,1,1000000000000,'Y',event);"" onpropertychange=""fnNumonly(this,'N',event);"" /></td>" + vbCrLf
-                        ChkStr += "</tr>" + vbCrLf
+                        strDynCtrlXML += "<tr id='" + strBOGrdTbl + "_TR" & Ctr & "'>" + vbCrLf
+                        strDynCtrlXML += "<td class = 'TDNameAdd' width='20%' ><span id='" + strBOGrdTbl + "_LBL" + BusnStr + "' class='mandatorylabel'>" + BusCapVal + "</span></td>" + vbCrLf
+                        strDynCtrlXML += "<td  class = 'TDValueAdd' width='80%'><input name='" + strBOGrdTbl + ":TXT" + BusnStr + "' type='text' maxlength='15' id='" + strBOGrdTbl + "_TXT" + BusnStr + "' class='textfocusout' onfocus='fnOnFocusTTBsn(this,event);' onblur=""fnOnLostFocus(this,'F',event);"" onkeypress=""fnNumkeypress(this,2,1,1000000000000,'Y',event);"" onpropertychange=""fnNumonly(this,'N',event);"" /></td>" + vbCrLf
+                        strDynCtrlXML += "</tr>" + vbCrLf
                         BusiColStr += BusCapVal + ":200px:Right:" + BusnStr + ","
                         BusiColTxtStr += strBOGrdTbl + "_TXT" + BusnStr + ","
-                        If strTxnAmount = "" Then
-                            strTxnAmount = strBOGrdTbl + "_TXTTxnAmount.TxnAmount:" + strBOGrdTbl + "_TXT" + BusnStr + "." + BusnStr + ":"
+                        If strFetchFlds = "" Then
+                            strFetchFlds = strBOGrdTbl + "_TXTTxnAmount.TxnAmount:" + strBOGrdTbl + "_TXT" + BusnStr + "." + BusnStr + ":"
                         Else
-                            strTxnAmount += strBOGrdTbl + "_TXT" + BusnStr + "." + BusnStr + ":"
+                            strFetchFlds += strBOGrdTbl + "_TXT" + BusnStr + "." + BusnStr + ":"
                         End If
                     Next
                     If BusiColTxtStr <> "" Then BusiColTxtStr = BusiColTxtStr.Remove(BusiColTxtStr.Length - 1, 1)
-                    ChkStr = "<table id='TTBCSHBusnsAct_CtrlTable' class='THeading' width='100%' border='0'>" + vbCrLf + ChkStr + vbCrLf + "</table>"
+                    strDynCtrlXML = "<table id='TTBCSHBusnsAct_CtrlTable' class='THeading' width='100%' border='0'>" + vbCrLf + strDynCtrlXML + vbCrLf + "</table>"
 
                     StrColstr = objBusnsOpts.Fn_BuildClmStr(dsFlds.Tables("TBLCONTROL").Rows(0)("BusnColumns")) + BusiColStr
                     StrColstr = "Option:100px:Left:HeadName," + StrColstr + "TxnAmount:200px:Right:TxnAmount"
-                    strTxtBOBnKAcc = objBusnsOpts.Fn_BOCtrlXML("TTBCSHBusnsAct_GrdTrans", StrColstr, StrBoGridXml)
+                    strBOGrdCols = objBusnsOpts.Fn_BOCtrlXML("TTBCSHBusnsAct_GrdTrans", StrColstr, strCtrlXML)
 
-                    dsFlds.Tables("TBLCONTROL").Rows(0)("BOGrdXML") = strTxtBOtxt
+                    dsFlds.Tables("TBLCONTROL").Rows(0)("BOGrdXML") = strBOGrdXML
                     dsFlds.Tables("TBLCONTROL").Rows(0)("BOTotXML") = BusiColTxtStr
-                    dsFlds.Tables("TBLCONTROL").Rows(0)("BOGrdCols") = strTxtBOBnKAcc
-                    dsFlds.Tables("TBLCONTROL").Rows(0)("BODynCtrlXML") = ChkStr
-                    dsFlds.Tables("TBLCONTROL").Rows(0)("BODynXML") = strTxnAmount
+                    dsFlds.Tables("TBLCONTROL").Rows(0)("BOGrdCols") = strBOGrdCols
+                    dsFlds.Tables("TBLCONTROL").Rows(0)("BODynCtrlXML") = strDynCtrlXML
+                    dsFlds.Tables("TBLCONTROL").Rows(0)("BODynXML") = strFetchFlds
                 End If
             End If
 
@@ -464,9 +453,7 @@ Public Function FnBtnCloseForAJAX(ByVal evScrId As String, ByVal StrMnuId As Str
                 dsFlds = Session(strevScrId & "Dsflds")
             End If
 
-            Dim StrXMLString2 As String
-            StrXMLString2 = objXMLMsg.FuncSetXMLString(ColnEntVar, dsFlds, strerrmsg)
-            Return StrXMLString2 & "<ErrStatus>" & strXmlmsg(0) & "</ErrStatus>"
+            Return objXMLMsg.FuncSetXMLString(ColnEntVar, dsFlds, strerrmsg) & "<ErrStatus>" & strXmlmsg(0) & "</ErrStatus>"
         Catch objExp As Exception
             WELNONOFRW.FRW.TTErrorHandler.ExceptionManager.Publish(objExp)
             Return "<CatchMsg>" & objExp.Message & "</CatchMsg>"
@@ -526,9 +513,7 @@ Public Function FnBtnCloseForAJAX(ByVal evScrId As String, ByVal StrMnuId As Str
             objXMLMsg.FuncGetXMLString(strXmlmsg(1), ColnEntVar, dsFlds, strerrmsg, StrDetXmlSchema)
 
             If Not strXmlmsg(0) = "-1" Then
-                Dim StrXMLString As String
-                StrXMLString = objXMLMsg.FuncSetXMLString(ColnEntVar, dsFlds, strerrmsg)
-                Return StrXMLString & "<ErrStatus>" & strXmlmsg(0) & "</ErrStatus>"
+                Return objXMLMsg.FuncSetXMLString(ColnEntVar, dsFlds, strerrmsg) & "<ErrStatus>" & strXmlmsg(0) & "</ErrStatus>"
             Else
                 FnChangeColValues("evRecStatus", "")
                 FnChangeColValues("evRecModifiedStatus", "")

@@ -341,7 +341,7 @@ Namespace CASHIERS.OM
             Dim dt As New DataTable
             dt.Columns.Add("CyID") : dt.Columns.Add("Option") : dt.Columns.Add("AcctID") : dt.Columns.Add("GLHead")
             dt.Columns.Add("Amount", GetType(Decimal))
-            Dim ds As New DataSet
+            Dim ds As DataSet
             If ScreenKind = "BA" Then
                 ds = FnXMLToDS(FnFld("TBLCONTROL", "OprtnDet_GrdXml"))
                 If ds.Tables.Count = 0 Then Return dt

@@ -245,7 +245,7 @@ Public Class TTBusnOptions
         sb.Append("<tr><td class='TDNameAdd'>Amount</td><td class='TDValueAdd'><input type='text' id='").Append(Id).Append("_TXTTxnAmount' class='textfocusout' readonly='readonly' tabindex='-1'").Append(StrDis).Append(" />")
         sb.Append(" <input type='button' id='").Append(Id).Append("_BtnAdd' value='Add' class='bobtn' onclick=""FnBOAdd('").Append(Id).Append("');""").Append(StrDis).Append(" /> <span id='").Append(Id).Append("_Msg' class='bomsg'></span></td></tr>")
         sb.Append("</table>")
-        sb.Append("<table id='").Append(Id).Append("_GrdTrans' class='bogrid'").Append(If(CInt(If(ViewState("HideGrid"), 0)) = TTYesNo.Yes, " style='display:none'", "")).Append("></table>")
+        sb.Append("<table id='").Append(Id).Append("_GrdTrans' class='bogrid'").Append(If(CInt(If(ViewState("HideGrid"), TTYesNo.No)) = TTYesNo.Yes, " style='display:none'", "")).Append("></table>")
         sb.Append("<div class='bototal'>Total: <span id='").Append(Id).Append("_Total'>0</span></div>")
         sb.Append("</div>")
         LitBO.Text = sb.ToString

@@ -40,17 +40,17 @@ Namespace DAL_WELNONO
         End Function
 
         ''' <summary>
-        ''' Finds the screen of a GetIt acronym the user's job role may open. Fills Branch with the
+        ''' Finds the screen of a GetIt acronym the user's job role may open. Fills ColGetItVals with the
         ''' screen's ScreenId, ScrAcronym, ScrType, Mode and KeyFields and returns the screen's
-        ''' address; an unknown acronym leaves Branch Nothing and returns "".
+        ''' address; an unknown acronym leaves ColGetItVals Nothing and returns "".
         ''' </summary>
-        Public Function FnGetItCommonForAJAX(ByVal StrCode As String, ByVal ScreenID As String, ByVal UsrId As String, ByVal JobRole As String, ByRef Branch As Collection, ByVal StrSeparator As String) As String
+        Public Function FnGetItCommonForAJAX(ByVal StrCode As String, ByVal ScreenID As String, ByVal UsrId As String, ByVal JobRole As String, ByRef ColGetItVals As Collection, ByVal StrSeparator As String) As String
             Dim col As Collection = (New Global.WELNONO.clsUIFunctions).FnGetItScreen(StrCode, JobRole, StrSeparator)
             If col Is Nothing Then
-                Branch = Nothing
+                ColGetItVals = Nothing
                 Return ""
             End If
-            Branch = col
+            ColGetItVals = col
             Return CStr(col("Link"))
         End Function
     End Class

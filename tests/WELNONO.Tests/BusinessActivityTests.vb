@@ -92,16 +92,16 @@ Public Class BusinessActivityTests
         Dim h = Header(Receipt, "RCP", "SB1001", "USD")
         h("CshrID") = "C01"
         Dim Grid As String = Cell(AddBatch(site, Svc, h, "", Batch("RCP", "SB1001", "USD", 20, 0)), "TBLCONTROL", "OprtnDet_GrdXml")
-        Dim Call3 = Function(Method As String, Tag As String, Ctl As Dictionary(Of String, String)) Service(site, Svc, Method, New Dictionary(Of String, String) From {
+        Dim CallService = Function(Method As String, Tag As String, Ctl As Dictionary(Of String, String)) Service(site, Svc, Method, New Dictionary(Of String, String) From {
             {"XMLString", Envelope(site, h, Ctl, Tag)}, {"AllowOverride", "false"}, {"StrSendToAudit", "test"}})
-        Dim Saved As XmlDocument = Call3("FnSetToDB", "F", New Dictionary(Of String, String) From {{"OprtnDet_GrdXml", Grid}, {"BOXML", ""}})
+        Dim Saved As XmlDocument = CallService("FnSetToDB", "F", New Dictionary(Of String, String) From {{"OprtnDet_GrdXml", Grid}, {"BOXML", ""}})
         Assert.Equal("-1", Saved.SelectSingleNode("R/ErrStatus").InnerText)
         Dim Id As Integer = SavedId("FnDispMsg('" & Saved.SelectSingleNode("R/TTMSG/ERRMSG").OuterXml & "',")
         Assert.Equal("D", Status(Id))
         h("InsGrpID") = CStr(Id)
-        Dim Fetched As XmlDocument = Call3("FnFetchFrmDB", "M", New Dictionary(Of String, String) From {{"BOXML", ""}})
+        Dim Fetched As XmlDocument = CallService("FnFetchFrmDB", "M", New Dictionary(Of String, String) From {{"BOXML", ""}})
         Assert.Contains("SB1001", Cell(Fetched, "TBLCONTROL", "OprtnDet_GrdXml"))
-        Assert.Equal("-1", Call3("FnDeleteFrmDB", "D", New Dictionary(Of String, String) From {{"BOXML", ""}}).SelectSingleNode("R/ErrStatus").InnerText)
+        Assert.Equal("-1", CallService("FnDeleteFrmDB", "D", New Dictionary(Of String, String) From {{"BOXML", ""}}).SelectSingleNode("R/ErrStatus").InnerText)
         Assert.Equal(0L, CLng(clsWELNONO.FnExecute("select count(*) from csh_tinstldgrhdr where insgrpid = @p0", Id)))
 
         Assert.Contains("/UL_CashClosure_Add.aspx?", site.PostService(Svc, "FnGetItForAJAX", New Dictionary(Of String, String) From {
