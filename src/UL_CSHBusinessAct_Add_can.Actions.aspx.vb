@@ -220,15 +220,15 @@ Partial Public Class UL_CSHBusinessAct_Add_can
 
         Try
             Dim strValue As Object
-            Dim strOpt As String
-            Dim strMod As String
+            Dim strMenuId As String
+            Dim strScrId As String
             Dim strTitle As String
             Dim strMenuVal As String
 
-            ' HdnPageQryStrVal holds positional values: 1 option, 2 module, 3 title, 4 menu
-            ' validation.
-            strOpt = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
-            strMod = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
+            ' HdnPageQryStrVal holds positional values: 1 menu ID (MID), 2 screen ID (SCR), 3 menu path
+            ' (MPT), 4 access rights (ACR).
+            strMenuId = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
+            strScrId = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
             strTitle = FnRetPageHdnVal(HdnPageQryStrVal.Value, 3) 'For Title 
             strMenuVal = FnRetPageHdnVal(HdnPageQryStrVal.Value, 4) 'For Menu Validation
 
@@ -449,7 +449,7 @@ Partial Public Class UL_CSHBusinessAct_Add_can
     ''' </summary>
     Public Function FnSelectGridAJAX(ByVal strOprtnDet As String, ByVal strSeldRecCnt As String, ByVal strOprID As String, ByVal strAcctID As String) As String
         Dim dsReqd As DataSet
-        Dim strCshrID As String
+        Dim strSeldSlNo As String
         Try
             If strOprtnDet <> "" Then
                 ' An empty selection means the first record.
@@ -457,7 +457,6 @@ Partial Public Class UL_CSHBusinessAct_Add_can
                     strSeldRecCnt = "1"
                 End If
                 Dim dsComnGrid As DataSet
-                dsComnGrid = New DataSet
                 dsComnGrid = objTdll.FnXMLToDS(strOprtnDet, "")
                 Dim intCnt As Integer
                 For intCnt = 0 To dsComnGrid.Tables(0).Rows.Count - 1
@@ -475,17 +474,16 @@ Partial Public Class UL_CSHBusinessAct_Add_can
                     strXML = strXML.Replace("&amp;#xA", "")
                     strXML = strXML.Replace("&amp;#xD", "")
                     strXML = strXML.Replace("&amp;#x9", "")
-                    dsGrid = New DataSet
                     dsGrid = objTdll.FnXMLToDS(strXML, "")
                     ' This looks for the record whose InsGrpSlNo equals the selected value. If
                     ' none matches, the selected value itself is used below.
                     If strSeldRecCnt = dsGrid.Tables(0).Rows(0).Item("InsGrpSlNo") Then
-                        strCshrID = dsGrid.Tables(0).Rows(0).Item("InsGrpSlNo")
+                        strSeldSlNo = dsGrid.Tables(0).Rows(0).Item("InsGrpSlNo")
                         Exit For
                     End If
                 Next
-                If strCshrID Is Nothing Then
-                    strCshrID = strSeldRecCnt
+                If strSeldSlNo Is Nothing Then
+                    strSeldSlNo = strSeldRecCnt
                 End If
 
                 For intCnt = 0 To dsComnGrid.Tables(0).Rows.Count - 1
@@ -493,7 +491,6 @@ Partial Public Class UL_CSHBusinessAct_Add_can
                     Dim drComnGrid As DataRow
                     drComnGrid = dsComnGrid.Tables(0).Rows(intCnt)
                     Dim dsGrid As DataSet
-                    dsGrid = New DataSet
                     Dim strXML As String
                     Dim strShortXML As String
                     strXML = dsComnGrid.Tables(0).Rows(intCnt).Item("XMLStr")
@@ -508,11 +505,10 @@ Partial Public Class UL_CSHBusinessAct_Add_can
 
                     dsGrid = objTdll.FnXMLToDS(strXML, "")
                     ' A row qualifies by InsGrpSlNo or by its 1-based position. For example, with
-                    ' strCshrID "2", the second row qualifies even if its serial number differs.
-                    If strCshrID = dsGrid.Tables(0).Rows(0).Item("InsGrpSlNo") Or strCshrID = intCnt + 1 Then
+                    ' strSeldSlNo "2", the second row qualifies even if its serial number differs.
+                    If strSeldSlNo = dsGrid.Tables(0).Rows(0).Item("InsGrpSlNo") Or strSeldSlNo = intCnt + 1 Then
                         ' The operation and the account must both match.
                         If drComnGrid.Item("OprtnID") = strOprID And drComnGrid.Item("AcctID") = strAcctID Then
-                            dsReqd = New DataSet
                             strXML = drComnGrid.Item("XMLStr")
                             strXML = strXML.Replace("&lt;", "<")
                             strXML = strXML.Replace("&gt;", ">")
@@ -525,7 +521,6 @@ Partial Public Class UL_CSHBusinessAct_Add_can
                             dsReqd = objTdll.FnXMLToDS(strXML, "")
                             '------Added ISIDH condition for checking whether IL account is unhistorical--------------------------------
                         ElseIf drComnGrid.Item("OprtnID") = strOprID And drComnGrid.Item("AcctID") <> strAcctID Then
-                            dsReqd = New DataSet
                             strXML = drComnGrid.Item("XMLStr")
                             ' XMLStr is parsed first only to read IsIDH and Prdid.
                             strXML = strXML.Replace("&lt;", "<")
@@ -592,7 +587,7 @@ nxt:                    Continue For
             ' intcntr is never assigned, so this is row 0, the single row just added.
             With dsShowGridXml.Tables(0).Rows(intcntr)
                 .Item("BusnsXML") = objTdll.FnXMLInAttrFrmt(dsReqd)
-                .Item("HdrCnt") = CInt(dsReqd.Tables(0).Rows.Count)
+                .Item("HdrCnt") = dsReqd.Tables(0).Rows.Count
             End With
             Return objTdll.FnDSToXML(dsShowGridXml)
 

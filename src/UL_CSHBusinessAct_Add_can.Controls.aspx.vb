@@ -125,7 +125,7 @@ Partial Class UL_CSHBusinessAct_Add_can
             End If
             FnGetOMTaskGroup(dsFlds)
 
-            Dim dsGrid As New DataSet
+            Dim dsGrid As DataSet
             ' The grid is rebuilt only in mode "M" and only when there is operation XML. The block
             ' below parses that XML again. More than one row shows DivGRDOprtnDet through a
             ' startup script, exactly one row unhides the grid in TTBCSHBusnsAct, and zero rows or
@@ -142,7 +142,7 @@ Partial Class UL_CSHBusinessAct_Add_can
                         strscript = "<SCRIPT language='javascript'>function OnLoad(){if (window.XMLHttpRequest && !(window.ActiveXObject)){document.getElementById('DivGRDOprtnDet').style.display='';}else{document.getElementById('DivGRDOprtnDet').style.display='block';}}  </SCRIPT>"
                         Page.RegisterStartupScript("DispGrid", strscript)
                     ElseIf dsGrid.Tables(0).Rows.Count = 1 Then
-                        TTBCSHBusnsAct.HideGrid = False
+                        TTBCSHBusnsAct.HideGrid = TTBusnOptions.TTYesNo.No
                     End If
                 End If
 
@@ -377,7 +377,7 @@ Partial Class UL_CSHBusinessAct_Add_can
                 .Item("CshrID") = ""
                 ' Numeric columns get 0 instead of an empty string. This matches the Double and
                 ' Int32 reads in FnRetriveFromDs.
-                .Item("InsGrpID") = CInt(0)
+                .Item("InsGrpID") = 0
                 .Item("JVNo") = ""
                 .Item("CyID") = ""
                 .Item("DBrID") = ""
@@ -403,7 +403,7 @@ Partial Class UL_CSHBusinessAct_Add_can
                 .Item("OprtnDet_GrdXml") = ""
                 .Item("OprtnDet_TotXml") = ""
                 .Item("OprtnDet_DelRows") = ""
-                .Item("OprtnDet_GridRecCnt") = CInt(0)
+                .Item("OprtnDet_GridRecCnt") = 0
                 .Item("OprtnDet_GetRecNo") = ""
                 .Item("CSHDenmDetl_DenomXml") = ""
                 .Item("CSHDenmDetl_DenomTot") = ""
@@ -412,7 +412,7 @@ Partial Class UL_CSHBusinessAct_Add_can
                 .Item("CSHDenmDetl_GetDenMode") = ""
                 .Item("CSHDenmDetl_CshXChg") = ""
                 .Item("BOXML") = ""
-                .Item("HdrCnt") = CInt(0)
+                .Item("HdrCnt") = 0
                 .Item("TotalXML") = ""
                 .Item("DeletedRec") = ""
                 .Item("AppropReq") = ""
@@ -420,7 +420,7 @@ Partial Class UL_CSHBusinessAct_Add_can
                 .Item("ActualApp") = ""
                 .Item("BusnColumns") = ""
                 .Item("BusnHdnColumns") = ""
-                .Item("GetGridRowsCnt") = CInt(0)
+                .Item("GetGridRowsCnt") = 0
                 .Item("OprtnDetl") = ""
                 .Item("OprtnName") = ""
                 .Item("OprBrID") = ""
@@ -539,7 +539,7 @@ Partial Class UL_CSHBusinessAct_Add_can
             ' applied by then.
             strAppropriatescript = "<SCRIPT language='javascript'>function OnLoad(){FnAppropriate('','TTBCSHBusnsAct');} </SCRIPT>"
             RegisterStartupScript("Approp", strAppropriatescript)
-            TTBCSHBusnsAct.GetAcctID = TXTAcctID.Text.ToString
+            TTBCSHBusnsAct.GetAcctID = TXTAcctID.Text
             Dim strPendingScript As String
             ' The pending-items script is added only when AppropReq, loaded into ShowPending, is
             ' exactly "Y". It runs where it stands, so the OnLoad defined above is kept.
@@ -549,11 +549,11 @@ Partial Class UL_CSHBusinessAct_Add_can
             End If
 
             With TTBCSHBusnsAct
-                .GetAcctID = TXTAcctID.Text.ToString
-                .GetPrdID = HDNPrdID.Value.ToString
+                .GetAcctID = TXTAcctID.Text
+                .GetPrdID = HDNPrdID.Value
 
-                .BrID = TXTBrID.Text.ToString
-                .Operation = TXTOprID.Text.ToString
+                .BrID = TXTBrID.Text
+                .Operation = TXTOprID.Text
 
                 .FnCreateCtrls()
                 .FnBuildGrdProp()

@@ -151,19 +151,19 @@ Partial Public Class UL_CSHBusinessAct_Add_can
             With dsFlds.Tables("CSH_tInstLdgrHdr").Rows(0)
                 ' Both drop-downs must have a selected item. With no selection SelectedItem is
                 ' Nothing and this line throws.
-                .Item("CVType") = Me.CBOCVType.SelectedItem.Value.ToString
-                .Item("BusnDt") = Me.LBLBusnDt.Text.ToString
-                .Item("CshrID") = Me.LBLCshrID.Text.ToString
+                .Item("CVType") = Me.CBOCVType.SelectedItem.Value
+                .Item("BusnDt") = Me.LBLBusnDt.Text
+                .Item("CshrID") = Me.LBLCshrID.Text
                 .Item("InsGrpID") = Me.TTNInsGrpID.NumericValue
-                .Item("CyID") = Me.CBOCyID.SelectedItem.Value.ToString
-                .Item("DBrID") = Me.DTXTBrID.Text.ToString
-                .Item("BrID") = Me.TXTBrID.Text.ToString
-                .Item("DOprID") = Me.DTXTOprID.Text.ToString
-                .Item("OprID") = Me.TXTOprID.Text.ToString
-                .Item("DAcctID") = Me.DTXTAcctID.Text.ToString
-                .Item("AcctID") = Me.TXTAcctID.Text.ToString
-                .Item("TokenNo") = Me.TXTTokenNum.Text.ToString
-                .Item("PrdID") = Me.HDNPrdID.Value.ToString
+                .Item("CyID") = Me.CBOCyID.SelectedItem.Value
+                .Item("DBrID") = Me.DTXTBrID.Text
+                .Item("BrID") = Me.TXTBrID.Text
+                .Item("DOprID") = Me.DTXTOprID.Text
+                .Item("OprID") = Me.TXTOprID.Text
+                .Item("DAcctID") = Me.DTXTAcctID.Text
+                .Item("AcctID") = Me.TXTAcctID.Text
+                .Item("TokenNo") = Me.TXTTokenNum.Text
+                .Item("PrdID") = Me.HDNPrdID.Value
             End With
 
 
@@ -199,7 +199,7 @@ Partial Public Class UL_CSHBusinessAct_Add_can
                 End If
 
                 ' OprtnDet_GrdXml and OprtnDetl both take the same hidden field value.
-                .Item("OprtnDet_GrdXml") = Me.HDNOprtnDetl.Value.ToString
+                .Item("OprtnDet_GrdXml") = Me.HDNOprtnDetl.Value
                 .Item("BOXML") = Me.HDNBOXML.Value
 
                 .Item("CSHDenmDetl_GetDenMode") = Me.DENCSHDenmDetl.GetDenMode
@@ -214,13 +214,13 @@ Partial Public Class UL_CSHBusinessAct_Add_can
                 .Item("BusnColumns") = Me.TTBCSHBusnsAct.BusnColumns
                 .Item("BusnHdnColumns") = Me.TTBCSHBusnsAct.BusnHdnColumns
                 .Item("GetGridRowsCnt") = Me.TTBCSHBusnsAct.GetGridRowsCnt
-                .Item("OprtnDetl") = Me.HDNOprtnDetl.Value.ToString
-                .Item("OprtnName") = Me.HDNOprtnName.Value.ToString
-                .Item("OprBrID") = Me.HDNOprBrID.Value.ToString
-                .Item("TxnSrc") = Me.HDNTxnSrc.Value.ToString
-                .Item("OprTag") = Me.HDNOprTag.Value.ToString
-                .Item("CusID") = Me.HdnCusID.Value.ToString
-                .Item("IsDenmReq") = Me.HdnIsDenmReq.Value.ToString
+                .Item("OprtnDetl") = Me.HDNOprtnDetl.Value
+                .Item("OprtnName") = Me.HDNOprtnName.Value
+                .Item("OprBrID") = Me.HDNOprBrID.Value
+                .Item("TxnSrc") = Me.HDNTxnSrc.Value
+                .Item("OprTag") = Me.HDNOprTag.Value
+                .Item("CusID") = Me.HdnCusID.Value
+                .Item("IsDenmReq") = Me.HdnIsDenmReq.Value
             End With
 
 
@@ -229,10 +229,10 @@ Partial Public Class UL_CSHBusinessAct_Add_can
                 dsFlds.Tables("TBLCONTROLDEF").Rows.Add(drDef)
             End If
             With dsFlds.Tables("TBLCONTROLDEF").Rows(0)
-                .Item("HDU_PK_ID") = Me.HDN_HDU_PK_ID.Value.ToString
-                .Item("URL") = Me.HDN_URL.Value.ToString
-                .Item("DynTlBrChange") = Me.HdnDynTlBrChange.Value.ToString
-                .Item("DisableAll") = Me.HDNDisableAll.Value.ToString
+                .Item("HDU_PK_ID") = Me.HDN_HDU_PK_ID.Value
+                .Item("URL") = Me.HDN_URL.Value
+                .Item("DynTlBrChange") = Me.HdnDynTlBrChange.Value
+                .Item("DisableAll") = Me.HDNDisableAll.Value
             End With
 
             ' The TBLOMTASK row must exist before ProcClearOMTaskDS works on the table.

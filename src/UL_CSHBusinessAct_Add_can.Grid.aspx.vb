@@ -30,7 +30,6 @@ Partial Public Class UL_CSHBusinessAct_Add_can
             funFound = False
 
             ' Call fn to convert XML to DS
-            funXmlDs = New DataSet
 
             funXmlDs = objTdll.FnXMLToDS(strGetXML, "")   'defined in common 'strClnt
 
@@ -164,7 +163,6 @@ Partial Public Class UL_CSHBusinessAct_Add_can
                 .Add("DenAmt", Type.GetType("System.String"))
                 .Add("TxnType", Type.GetType("System.String"))
             End With
-            funDs = New DataSet
             funDs = objTdll.FnXMLToDS(strTagXml, "")   'defined in common 'strClnt
             Dim rw As DataRow
             Dim dr As DataRow
@@ -276,12 +274,11 @@ Partial Public Class UL_CSHBusinessAct_Add_can
                 Else
                     ' Records are joined with "|", which FnFillBOGrd splits on. A "|" inside a
                     ' record's XML would cut that record in two.
-                    HDNBOXML.Value = HDNBOXML.Value.ToString & "|" & TTBCSHBusnsAct.GetXML.ToString 'strclnt
+                    HDNBOXML.Value = HDNBOXML.Value & "|" & TTBCSHBusnsAct.GetXML 'strclnt
                 End If
             End If
 
             ' Call fn to convert XML to DS
-            funXmlDs = New DataSet
 
             funXmlDs = objTdll.FnXMLToDS(TTBCSHBusnsAct.GetXML, "")   'defined in common 'strClnt
 
@@ -379,7 +376,7 @@ Partial Public Class UL_CSHBusinessAct_Add_can
                 If HDNOprtnDetl.Value = "<NewDataSet/>" Then
                     HDNOprtnDetl.Value = "<NewDataSet>" & strGrdXml
                 Else
-                    HDNOprtnDetl.Value = HDNOprtnDetl.Value.ToString.Replace("</NewDataSet>", strGrdXml)
+                    HDNOprtnDetl.Value = HDNOprtnDetl.Value.Replace("</NewDataSet>", strGrdXml)
                 End If
             End If
             ' The merged XML is written back so the grid shows old and new rows together.
@@ -403,7 +400,6 @@ Partial Public Class UL_CSHBusinessAct_Add_can
                 .Add("DenAmt", Type.GetType("System.String"))
                 .Add("TxnType", Type.GetType("System.String"))
             End With
-            funDs = New DataSet
             funDs = objTdll.FnXMLToDS(HDNOprtnDetl.Value, "")   'defined in common 'strClnt
             Dim rw As DataRow
             Dim dr As DataRow
@@ -504,7 +500,7 @@ Partial Public Class UL_CSHBusinessAct_Add_can
             If HDNOprtnDetl.Value <> "" Then
                 'search and delete users business object from the GrdXml
                 GrdXml = HDNOprtnDetl.Value
-                Dim ds As DataSet = New DataSet()
+                Dim ds As DataSet
                 ds = objTdll.FnXMLToDS(GrdXml, "")
                 ' Loops from the last row down, so deleting a row does not shift the indexes still
                 ' to be visited.
@@ -513,7 +509,7 @@ Partial Public Class UL_CSHBusinessAct_Add_can
                     ' Grid rows keep the operator in OprtnID, which was filled from the record's
                     ' OprID when the row was added. This lets both lists be filtered on the same
                     ' operator value.
-                    If row.Item("OprtnID") = TXTOprID.Text.ToString Then
+                    If row.Item("OprtnID") = TXTOprID.Text Then
                         row.Delete()
                     End If
                 Next
@@ -537,12 +533,11 @@ Partial Public Class UL_CSHBusinessAct_Add_can
                 Dim tmpXmlGrd() As String = HDNBOXML.Value.Split("|")
                 HDNBOXML.Value = ""
                 Dim ds As DataSet
-                ds = New DataSet
                 For I As Integer = 0 To tmpXmlGrd.Length - 1
                     ds = objTdll.FnXMLToDS(tmpXmlGrd(I), "")
                     For Cnt As Integer = ds.Tables(0).Rows.Count - 1 To 0 Step -1
                         Dim row As DataRow = ds.Tables(0).Rows(Cnt)
-                        If row.Item("OprID") = TXTOprID.Text.ToString Then
+                        If row.Item("OprID") = TXTOprID.Text Then
                             row.Delete()
                         End If
                     Next

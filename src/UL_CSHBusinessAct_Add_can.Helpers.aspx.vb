@@ -18,13 +18,13 @@ Partial Class UL_CSHBusinessAct_Add_can
 
     Private Function FnGHUToolBarAction(ByVal Action As String, Optional ByVal blnFrmShowMsg As Boolean = False)
         Try
-            Dim StrMenuId As String, StrScrId As String, StrScrAcrc As String, StrRoleAcrc As String
+            Dim StrMenuId As String, StrScrId As String, StrScrAcrc As String, StrMenuPath As String
             StrMenuId = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
             StrScrId = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
             ' Position 4 is the ACR value and position 3 the MPT value, matching the order written
             ' by FnInitScrSessions.
             StrScrAcrc = FnRetPageHdnVal(HdnPageQryStrVal.Value, 4)
-            StrRoleAcrc = FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
+            StrMenuPath = FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
 
             Select Case ToolTxt.Value.Trim
                 Case "G"
@@ -46,9 +46,9 @@ Partial Class UL_CSHBusinessAct_Add_can
                         ' Child pages add CHILD=YES so the add page keeps child behaviour after
                         ' the redirect.
                         If IsChildPage Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrScrAcrc & "&MID=" & StrMenuId & "&SCR=" & StrScrId & "&MPT=" & StrRoleAcrc & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrScrAcrc & "&MID=" & StrMenuId & "&SCR=" & StrScrId & "&MPT=" & StrMenuPath & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrScrAcrc & "&MID=" & StrMenuId & "&SCR=" & StrScrId & "&MPT=" & StrRoleAcrc, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrScrAcrc & "&MID=" & StrMenuId & "&SCR=" & StrScrId & "&MPT=" & StrMenuPath, False)
                         End If
                         ' Redirect does not end the request here, so leaving the function prevents
                         ' the in-place action below from also running.
@@ -66,9 +66,9 @@ Partial Class UL_CSHBusinessAct_Add_can
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrScrAcrc & "&MID=" & StrMenuId & "&SCR=" & StrScrId & "&MPT=" & StrRoleAcrc & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrScrAcrc & "&MID=" & StrMenuId & "&SCR=" & StrScrId & "&MPT=" & StrMenuPath & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrScrAcrc & "&MID=" & StrMenuId & "&SCR=" & StrScrId & "&MPT=" & StrRoleAcrc, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrScrAcrc & "&MID=" & StrMenuId & "&SCR=" & StrScrId & "&MPT=" & StrMenuPath, False)
                         End If
                         Exit Function
                     End If
@@ -84,9 +84,9 @@ Partial Class UL_CSHBusinessAct_Add_can
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrScrAcrc & "&MID=" & StrMenuId & "&SCR=" & StrScrId & "&MPT=" & StrRoleAcrc & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrScrAcrc & "&MID=" & StrMenuId & "&SCR=" & StrScrId & "&MPT=" & StrMenuPath & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrScrAcrc & "&MID=" & StrMenuId & "&SCR=" & StrScrId & "&MPT=" & StrRoleAcrc, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrScrAcrc & "&MID=" & StrMenuId & "&SCR=" & StrScrId & "&MPT=" & StrMenuPath, False)
                         End If
                         Exit Function
                     End If
@@ -104,7 +104,7 @@ Partial Class UL_CSHBusinessAct_Add_can
     Private Function FnGetIt()
         Try
             Dim strGetVal As String = Request.Form("txtGetIt").ToUpper
-            Dim arrValues As Collection = New Collection
+            Dim arrValues As Collection
             arrValues = objUIFunctions.FnGetItCommon(strGetVal, FnRetPageHdnVal(HdnPageQryStrVal.Value, 2), CStr(Session("evUsrId")), CStr(Session("evJobRole")))
             Dim StrOldMnuScr As String
             ' With no result the request ends here and focus returns to the code box.
@@ -135,9 +135,7 @@ Partial Class UL_CSHBusinessAct_Add_can
                 ' With more than one part, "EV" and "N" screens open in a new window and other
                 ' types redirect. "EV" also sets evScrType in Session.
                 If arrValues("SplitLength") > 1 Then
-                    Dim strScrType = UCase(arrValues("ScrType"))
-
-                    Select Case strScrType
+                    Select Case UCase(arrValues("ScrType"))
                         Case "EV"
                             Session("evScrType") = "EV"
                             RegisterStartupScript("OpenNewWindow", arrValues("PageType"))
@@ -235,16 +233,16 @@ Partial Class UL_CSHBusinessAct_Add_can
     End Function
     Private Function FnShowMsgPage(ByVal Action As String, Optional ByVal AfterTbAction As Boolean = False)
         Try
-            Dim strMsgScript As String, ScrType As String, StrXDoc As XmlDocument, xmlErrMsg As XmlNode
+            Dim strMsgScript As String, ScrType As String, XDoc As XmlDocument, xmlErrMsg As XmlNode
             Dim btnType As String, defFocus As String, defEvent As String
 
-            StrXDoc = New XmlDocument
-            StrXDoc.XmlResolver = Nothing
-            StrXDoc.LoadXml(StrRtnErrMsg)
-            xmlErrMsg = StrXDoc.SelectSingleNode("ERRMSG")
+            XDoc = New XmlDocument
+            XDoc.XmlResolver = Nothing
+            XDoc.LoadXml(StrRtnErrMsg)
+            xmlErrMsg = XDoc.SelectSingleNode("ERRMSG")
             'Check If MSGBOXSET node exists. If Exists then Dont check for Action Tag. Get the values from this node itself.
             If xmlErrMsg.SelectNodes("MSGBOXSET").Count > 0 Then
-                Call FnMsgBoxSettings(StrXDoc, btnType, defFocus, defEvent)
+                Call FnMsgBoxSettings(XDoc, btnType, defFocus, defEvent)
             Else
                 Select Case Action
                     Case "F", "V", "D", "N", "M", "R", "H", "G", "U", "E", "PB", "Z"
@@ -312,13 +310,13 @@ Partial Class UL_CSHBusinessAct_Add_can
                                        ByVal value As String) As String
         Try
             Dim xmlDoc As New XmlDocument
-            Dim xml_NodeList As XmlElement
+            Dim xmlElmnt As XmlElement
             xmlDoc.XmlResolver = Nothing
             xmlDoc.LoadXml(XMLStr)
-            xml_NodeList = CType(xmlDoc.GetElementsByTagName(TagName).Item(0), XmlElement)
+            xmlElmnt = CType(xmlDoc.GetElementsByTagName(TagName).Item(0), XmlElement)
             ' The new content is the current MSGVALUE text with value appended. It is set as
             ' InnerXml, so markup in either part is parsed.
-            xml_NodeList.InnerXml = FnGetTagValue(XMLStr, "MSGVALUE") + value
+            xmlElmnt.InnerXml = FnGetTagValue(XMLStr, "MSGVALUE") + value
             Return xmlDoc.InnerXml
         Catch
             Throw
@@ -326,16 +324,16 @@ Partial Class UL_CSHBusinessAct_Add_can
     End Function
     Private Function FnGetTagValue(ByVal Str As String, ByVal TagName As String) As String
         Dim xmlDoc As XmlDocument
-        Dim xmlNode As XmlNodeList
+        Dim xmllist As XmlNodeList
         Try
             xmlDoc = New XmlDocument
             xmlDoc.XmlResolver = Nothing
             xmlDoc.LoadXml(Str)
             ' Only the first element with this name is read, and its InnerXml keeps any child
             ' markup. Returns "" when there is none.
-            xmlNode = xmlDoc.GetElementsByTagName(TagName)
-            If xmlNode.Count > 0 Then
-                Return xmlNode.Item(0).InnerXml
+            xmllist = xmlDoc.GetElementsByTagName(TagName)
+            If xmllist.Count > 0 Then
+                Return xmllist.Item(0).InnerXml
             Else
                 Return ""
             End If
@@ -349,7 +347,7 @@ Partial Class UL_CSHBusinessAct_Add_can
     ''' </summary>
     Private Function FnRetPageHdnVal(ByVal Value As String, ByVal ForMenuOrScreenOrPathOrRights As Int32) As String
         Try
-            Dim ArrValues(4) As String
+            Dim ArrValues() As String
             ArrValues = Split(Value, "|")
             If Not ArrValues.Length < ForMenuOrScreenOrPathOrRights Then
                 FnRetPageHdnVal = ArrValues(ForMenuOrScreenOrPathOrRights - 1)
@@ -364,12 +362,10 @@ Partial Class UL_CSHBusinessAct_Add_can
 #Region "Transaction Tool Bar functions"
 
     Private Function FnGetUnAuthorizedId(ByVal ScrId As String, ByVal KeyFields As String)
-        Dim ArrUIVals(2) As String
         Dim StrUnqId As String
         Try
             StrUnqId = CStr(Session("UNQID"))
-            ArrUIVals = objUIFunctions.FnGetUnAuthorizedId(StrUnqId, ScrId, KeyFields)
-            Return ArrUIVals
+            Return objUIFunctions.FnGetUnAuthorizedId(StrUnqId, ScrId, KeyFields)
         Catch
             Throw
         End Try

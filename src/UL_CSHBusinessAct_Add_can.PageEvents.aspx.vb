@@ -208,19 +208,19 @@ Partial Public Class UL_CSHBusinessAct_Add_can
     End Sub
     Private Sub Page_PreRender(sender As System.Object, e As System.EventArgs) Handles Me.PreRender
         Dim ScrStrTemp As String
-        Dim HDNChildPgValue As String
+        Dim strScrID As String
         Try
 
-            HDNChildPgValue = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
+            strScrID = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
             If Not IsPostBack Then
                 ' The parent handoff keys are only for the first load of this page. They are
                 ' removed here, after Page_Load has used them, so a later visit does not pick up
                 ' stale values.
-                If Not (Session(HDNChildPgValue + "PrntTlBarAXN") Is Nothing) Then
-                    Session.Remove(HDNChildPgValue + "PrntTlBarAXN")
+                If Not (Session(strScrID + "PrntTlBarAXN") Is Nothing) Then
+                    Session.Remove(strScrID + "PrntTlBarAXN")
                 End If
-                If Not (Session(HDNChildPgValue + "CALLED") Is Nothing) Then
-                    Session.Remove(HDNChildPgValue + "CALLED")
+                If Not (Session(strScrID + "CALLED") Is Nothing) Then
+                    Session.Remove(strScrID + "CALLED")
                 End If
             End If
             ' Registering "ExecuteTask" earlier in this request means the task already ran, so it
@@ -272,9 +272,7 @@ Partial Public Class UL_CSHBusinessAct_Add_can
             ' evOMSplValue is emitted as-is as a startup script, so it must hold complete script
             ' markup.
             If Not FnRtnColValue("evOMSplValue") = "" Then
-                Dim srtOMSplVal As String
-                srtOMSplVal = FnRtnColValue("evOMSplValue")
-                RegisterStartupScript("btnHidden", srtOMSplVal)
+                RegisterStartupScript("btnHidden", FnRtnColValue("evOMSplValue"))
             End If
 
         Catch ex As Exception

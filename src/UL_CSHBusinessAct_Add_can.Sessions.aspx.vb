@@ -201,7 +201,6 @@ Partial Public Class UL_CSHBusinessAct_Add_can
         Dim strX As String
 
         Try
-            dsMenu = New DataSet
             dsMenu = ObjOmMgr.FnGetUpMenuDetl(FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) + Session("evUsrId") + Now.TimeOfDay.ToString, FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Session("evUsrId"), Session("evJobRole"))
             If dsMenu.Tables.Count > 0 AndAlso dsMenu.Tables(0).Rows.Count > 0 Then
                 drMenu = dsMenu.Tables(0).Rows(0)
@@ -238,7 +237,6 @@ Partial Public Class UL_CSHBusinessAct_Add_can
         Dim strX As String
 
         Try
-            dsMenu = New DataSet
             dsMenu = ObjOmMgr.FnGetTopMenuDetl(FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) + Session("evUsrId") + Now.TimeOfDay.ToString, FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Session("evUsrId"), Session("evJobRole"))
             If dsMenu.Tables.Count > 0 AndAlso dsMenu.Tables(0).Rows.Count > 0 Then
                 drMenu = dsMenu.Tables(0).Rows(0)

@@ -64,12 +64,12 @@ Partial Class UL_CSHBusinessAct_Add_can
     ''' empty FnName, each task runs on the server and the result is Nothing.
     ''' </summary>
     Private Function FnSplitTaskGrp(ByVal Value As String, ByVal FnName As String) As String
-        Dim IntLoopCount, intStrLen As Int32
+        Dim IntLoopCount, intLastIdx As Int32
         Dim StrTaskNameArr() As String
         Try
             StrTaskNameArr = Split(Value, "|")
-            intStrLen = StrTaskNameArr.Length - 1
-            For IntLoopCount = 0 To intStrLen
+            intLastIdx = StrTaskNameArr.Length - 1
+            For IntLoopCount = 0 To intLastIdx
                 If FnName <> "" Then
                     ' The result starts as Nothing, and concatenating onto it yields the plain
                     ' string.

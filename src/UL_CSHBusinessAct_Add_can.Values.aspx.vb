@@ -92,14 +92,14 @@ Partial Public Class UL_CSHBusinessAct_Add_can
 
     Private Function FnGetItAction()
         Try
-            Dim strPreviousPageName As String
-            ' Part 2 of the hidden query value names the calling page. Its session keys are read
-            ' only when both the toolbar action and the called key are present.
-            strPreviousPageName = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
-            If Session(strPreviousPageName & "PrntTlBarAXN") IsNot Nothing Then
-                If Session(strPreviousPageName & "CALLED") IsNot Nothing Then
-                    FnChangeColValues("evOprtnTag", Session(strPreviousPageName & "PrntTlBarAXN"), False)
-                    ProcRetKeyFldValFrmSes(Session(strPreviousPageName & "CALLED"))
+            Dim strScrID As String
+            ' Part 2 of the hidden query value is this screen's ID, under which the calling page stored
+            ' its session keys. They are read only when both the toolbar action and the called key are present.
+            strScrID = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
+            If Session(strScrID & "PrntTlBarAXN") IsNot Nothing Then
+                If Session(strScrID & "CALLED") IsNot Nothing Then
+                    FnChangeColValues("evOprtnTag", Session(strScrID & "PrntTlBarAXN"), False)
+                    ProcRetKeyFldValFrmSes(Session(strScrID & "CALLED"))
                 End If
             End If
         Catch
@@ -116,7 +116,6 @@ Partial Public Class UL_CSHBusinessAct_Add_can
             Dim RowGroup As DataRow
             For iRowCount = 0 To dsFlds.Tables("TBLOMTASK").Rows.Count - 1
                 RowGroup = dsFlds.Tables("TBLOMTASK").Rows(iRowCount)
-                CtlID = ""
                 CtlID = Trim(FnChkDBNull(RowGroup("CTLID"), "String"))
                 enable = LCase(Trim(FnChkDBNull(RowGroup("ENABLE"), "String")))
                 ctlVisible = LCase(Trim(FnChkDBNull(RowGroup("VISIBLE"), "String")))
@@ -212,7 +211,7 @@ Partial Public Class UL_CSHBusinessAct_Add_can
                 ' with a blank key or no "|" are skipped.
                 For ilndex = 0 To splitSessvalues.Length - 1
                     If splitSessvalues(ilndex) <> "" Then
-                        Dim splitvalues(2) As String
+                        Dim splitvalues() As String
                         splitvalues = FnSplit(splitSessvalues(ilndex), "|")
                         If splitvalues.Length > 1 And splitvalues(0) <> "" Then
                             Session(splitvalues(0)) = splitvalues(1)
@@ -330,16 +329,16 @@ Partial Public Class UL_CSHBusinessAct_Add_can
 #End Region
 
 #Region "FORMATING XML FOR DENOMDET"
-    Private Function FnFormDenomXML(ByVal strBOCtrl As TTBusnOptions, Optional ByVal strDenom As CyDenom_can = Nothing)
+    Private Function FnFormDenomXML(ByVal objBOCtrl As TTBusnOptions, Optional ByVal objDenom As CyDenom_can = Nothing)
         Try
-            Dim dsSum As New DataSet
-            Dim RegDs As New DataSet
+            Dim dsSum As DataSet
+            Dim RegDs As DataSet
             Dim rRow As DataRow
 
             ' The denomination XML is built only when the options require denominations and a
-            ' denomination control is passed. Otherwise strDenom keeps its current DenomDet.
-            If (strBOCtrl.IsDenomReq = TTBusnOptions.TTYesNo.Yes) And Not (IsNothing(strDenom)) Then
-                If strBOCtrl.GetXML <> "" Then
+            ' denomination control is passed. Otherwise objDenom keeps its current DenomDet.
+            If (objBOCtrl.IsDenomReq = TTBusnOptions.TTYesNo.Yes) And Not (IsNothing(objDenom)) Then
+                If objBOCtrl.GetXML <> "" Then
                     RegDs = New DataSet : Dim pRow As DataRow
                     RegDs.Tables.Add("Table")
                     RegDs.Tables(0).TableName = "ITEMDET"
@@ -354,7 +353,7 @@ Partial Public Class UL_CSHBusinessAct_Add_can
                         .Add("DenAmt", Type.GetType("System.String"))
                         .Add("TxnType", Type.GetType("System.String"))
                     End With
-                    dsSum = objTdll.FnXMLToDS(strBOCtrl.GetXML, "")
+                    dsSum = objTdll.FnXMLToDS(objBOCtrl.GetXML, "")
                     If dsSum.Tables.Count > 0 Then
                         For i = 0 To dsSum.Tables(0).Rows.Count - 1
                             If RegDs.Tables(0).Rows.Count > 0 Then
@@ -399,7 +398,7 @@ Partial Public Class UL_CSHBusinessAct_Add_can
                                 Next
                             End If
                         Next
-                        strDenom.DenomDet = objTdll.FnXMLInAttrFrmt(RegDs)
+                        objDenom.DenomDet = objTdll.FnXMLInAttrFrmt(RegDs)
                     End If
                 End If
             End If
@@ -411,22 +410,22 @@ Partial Public Class UL_CSHBusinessAct_Add_can
 
 #Region "REGY"
 
-    Private Function FnChangeAttribute(ByVal HdnCtlName As String) As String
+    Private Function FnChangeAttribute(ByVal StrXML As String) As String
         Try
-            If Trim(HdnCtlName) <> "" Then
-                Dim dsChgHdrXML As New DataSet : Dim col As DataColumn
-                dsChgHdrXML = objTdll.FnXMLToDS(HdnCtlName, "")
+            If Trim(StrXML) <> "" Then
+                Dim dsChgHdrXML As DataSet : Dim col As DataColumn
+                dsChgHdrXML = objTdll.FnXMLToDS(StrXML, "")
                 ' Columns are switched to element mapping so GetXml writes each value as a child
                 ' element. Only the first table is converted.
                 For Each col In dsChgHdrXML.Tables(0).Columns
                     col.ColumnMapping = System.Data.MappingType.Element
                 Next
-                HdnCtlName = dsChgHdrXML.Tables(0).DataSet.GetXml
+                StrXML = dsChgHdrXML.Tables(0).DataSet.GetXml
             Else
                 ' A blank input returns an empty string without parsing.
-                HdnCtlName = ""
+                StrXML = ""
             End If
-            Return HdnCtlName
+            Return StrXML
         Catch
             Throw
         End Try
@@ -440,10 +439,8 @@ Partial Public Class UL_CSHBusinessAct_Add_can
             ' The list must be filled first so the stored OprType can be selected by value further
             ' down.
             FnFillcombo(CBOCVType, "CVT") 'need this for setting default value
-            Dim sSplitP As String
             Dim sSplitP1(), sSplitP2() As String
-            sSplitP = KeyWords
-            sSplitP1 = Split(sSplitP, StrSeperator)
+            sSplitP1 = Split(KeyWords, StrSeperator)
             Dim i As Integer
 
             ' Fields 3 to 8 of the key string map to screen fields by position. Field 5 is read
@@ -451,22 +448,20 @@ Partial Public Class UL_CSHBusinessAct_Add_can
             For i = 3 To sSplitP1.Length - 1
                 Select Case i
                     Case 3
-                        HDNOprBrID.Value = sSplitP1(3).ToString
+                        HDNOprBrID.Value = sSplitP1(3)
                     Case 4
-                        FnSetBlnValue(CHKChkForIDH, sSplitP1(4).ToString)
+                        FnSetBlnValue(CHKChkForIDH, sSplitP1(4))
                     Case 5
 
                     Case 6
-                        TXTOprID.Text = sSplitP1(6).ToString
+                        TXTOprID.Text = sSplitP1(6)
                     Case 7
-                        LBLBusnDt.Text = sSplitP1(7).ToString
+                        LBLBusnDt.Text = sSplitP1(7)
                     Case 8
-                        TTNInsGrpID.Text = sSplitP1(8).ToString
+                        TTNInsGrpID.Text = sSplitP1(8)
                 End Select
             Next
 
-            dsReadXmlCuac = New DataSet
-            ReDim sSplitP2(2)
             sSplitP2 = objOMan.Fn_CSH_sCSelCSHRID(LBLBusnDt.Text, TTNInsGrpID.Text, HDNOprBrID.Value, TXTOprID.Text)
             ' Element 1 of the returned array holds the record XML. Only its first row is used.
             dsReadXmlCuac = objTdll.FnXMLToDS(sSplitP2(1), "")
@@ -476,10 +471,10 @@ Partial Public Class UL_CSHBusinessAct_Add_can
                 ' Field 2 is the action code. "C" opens the record as "M", and a blank code opens
                 ' it as "Z".
                 Select Case sSplitP1(2)
-                    Case CStr("C")
-                        ToolTxt.Value = CStr("M")
-                    Case CStr("")
-                        ToolTxt.Value = CStr("Z")
+                    Case "C"
+                        ToolTxt.Value = "M"
+                    Case ""
+                        ToolTxt.Value = "Z"
                     Case Else
                         ToolTxt.Value = sSplitP1(2)
                 End Select
@@ -495,7 +490,7 @@ Partial Public Class UL_CSHBusinessAct_Add_can
                 ' PRIMARYKEY is cleared after it is read, so a later call does not reuse it.
                 Session("PRIMARYKEY") = Nothing
             Else
-                ToolTxt.Value = CStr("Z")
+                ToolTxt.Value = "Z"
             End If
 
         Catch
