@@ -271,21 +271,21 @@ Partial Public Class UL_CSHBusinessAct_Add
     Private Sub FnChangeToPreTBAction()
         Try
             Dim ScrTBbuild As String
-            Dim ScrToolBarId As String
+            Dim ScrType As String
             ' A screen type in ViewState takes precedence. Otherwise it is "Y" when the page has a
             ' child page and "N" when it does not. The same value goes to HdnScrType and to both
             ' toolbar script calls.
             If ViewState("ScrType") <> Nothing Then
-                ScrToolBarId = ViewState("ScrType")
+                ScrType = ViewState("ScrType")
             Else
                 If blnHasChildPage = True Then
-                    ScrToolBarId = "Y"
+                    ScrType = "Y"
                 Else
-                    ScrToolBarId = "N"
+                    ScrType = "N"
                 End If
             End If
-            HdnScrType.Value = Trim(ScrToolBarId)
-            ScrTBbuild = "<SCRIPT language='javascript'>objTB.Build('" & Trim(ScrToolBarId) & "');objTB.fnChangeTBBtn('" & Trim(ScrToolBarId) & "');" & "</SCRIPT>"
+            HdnScrType.Value = Trim(ScrType)
+            ScrTBbuild = "<SCRIPT language='javascript'>objTB.Build('" & Trim(ScrType) & "');objTB.fnChangeTBBtn('" & Trim(ScrType) & "');" & "</SCRIPT>"
             RegisterStartupScript("ChangeToPreTBAction", ScrTBbuild)
         Catch
             Throw
@@ -429,7 +429,6 @@ Public Function FnSelectGridAJAX(ByVal strOprtnDet As String, ByVal strSeldRecCn
                 If strSeldRecCnt = "" Then
                     strSeldRecCnt = "1"
                 End If
-                objdsDet = New DataSet
                 objdsDet = objTdll.FnXMLToDS(strOprtnDet, "")
                 Dim i As Integer
                 For i = 0 To objdsDet.Tables(0).Rows.Count - 1
@@ -444,7 +443,6 @@ Public Function FnSelectGridAJAX(ByVal strOprtnDet As String, ByVal strSeldRecCn
                     strStringRead = strStringRead.Replace("&amp;#xA", "")
                     strStringRead = strStringRead.Replace("&amp;#xD", "")
                     strStringRead = strStringRead.Replace("&amp;#x9", "")
-                    objdsStrng = New DataSet
                     objdsStrng = objTdll.FnXMLToDS(strStringRead, "")
                     ' Only the first row of each parsed record is compared. The first row whose
                     ' serial number equals the selection sets the lookup key.
@@ -461,7 +459,6 @@ Public Function FnSelectGridAJAX(ByVal strOprtnDet As String, ByVal strSeldRecCn
                 For i = 0 To objdsDet.Tables(0).Rows.Count - 1
                     objdr = objdsDet.Tables(0).Rows(i)
 
-                    objdsStrng = New DataSet
                     strStringRead = objdsDet.Tables(0).Rows(i)("XMLStr")
                     strStringRead = strStringRead.Replace("&lt;", "<")
                     strStringRead = strStringRead.Replace("&gt;", ">")
@@ -479,7 +476,6 @@ Public Function FnSelectGridAJAX(ByVal strOprtnDet As String, ByVal strSeldRecCn
                         ' An exact match needs both the operation ID and the account ID. It stops
                         ' the scan at the first such row.
                         If objdr("OprtnID") = strOprID And objdr("AcctID") = strAcctID Then
-                            objdsRstrnt = New DataSet
                             strStringRead = objdr("XMLStr")
                             strStringRead = strStringRead.Replace("&lt;", "<")
                             strStringRead = strStringRead.Replace("&gt;", ">")
@@ -492,7 +488,6 @@ Public Function FnSelectGridAJAX(ByVal strOprtnDet As String, ByVal strSeldRecCn
                             objdsRstrnt = objTdll.FnXMLToDS(strStringRead, "")
                             Exit For
                         ElseIf objdr("OprtnID") = strOprID And objdr("AcctID") <> strAcctID Then
-                            objdsRstrnt = New DataSet
                             strStringRead = objdr("XMLStr")
                             strStringRead = strStringRead.Replace("&lt;", "<")
                             strStringRead = strStringRead.Replace("&gt;", ">")

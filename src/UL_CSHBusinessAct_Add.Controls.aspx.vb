@@ -103,7 +103,7 @@ Inherits System.Web.UI.Page
             End If
             ' TBLOMTASK gets a row first, so FnGetOMTaskGroup always finds at least one row.
             FnGetOMTaskGroup(dsFlds)
-            Dim dsFromServer As New DataSet
+            Dim dsFromServer As DataSet
             ' Mode "M" with operation-detail XML only. More than one row shows DivGRDOprtnDet,
             ' exactly one row shows the grid inside TTBCSHBusnsAct, and zero rows or no tables
             ' change nothing.
@@ -445,7 +445,7 @@ Inherits System.Web.UI.Page
             RegisterStartupScript("Approp", scriptstring)
             ' The account is passed before the pending check; the With block below sets it again
             ' together with the product, branch and operation.
-            TTBCSHBusnsAct.GetAcctID = TXTAcctID.Text.ToString
+            TTBCSHBusnsAct.GetAcctID = TXTAcctID.Text
             ' ShowPending is loaded from TBLCONTROL.AppropReq, and the pending script is
             ' registered only for an exact "Y".
             If (TTBCSHBusnsAct.ShowPending = "Y") Then
@@ -457,10 +457,10 @@ Inherits System.Web.UI.Page
             End If
             ''Adding for Appropriation
             With TTBCSHBusnsAct
-                .GetAcctID = TXTAcctID.Text.ToString
-                .GetPrdID = HDNPrdID.Value.ToString
-                .BrID = TXTBrID.Text.ToString
-                .Operation = TXTOprID.Text.ToString
+                .GetAcctID = TXTAcctID.Text
+                .GetPrdID = HDNPrdID.Value
+                .BrID = TXTBrID.Text
+                .Operation = TXTOprID.Text
                 .FnCreateCtrls()
                 .FnBuildGrdProp()
             End With

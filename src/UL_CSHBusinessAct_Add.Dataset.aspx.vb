@@ -286,7 +286,7 @@ Partial Public Class UL_CSHBusinessAct_Add
     ' Args : Values from the screen are stored in the tables defined in FnInitDataset
 
     Function FnAssignToDataset()
-        Dim objRow, objRowAudit As DataRow
+        Dim objRow, objRowOMTask As DataRow
         Dim objCtl As DataRow
         Dim objDRow As DataRow
         Try
@@ -302,21 +302,19 @@ Partial Public Class UL_CSHBusinessAct_Add
                 ' SelectedItem is Nothing when the list has no items, and the line then throws
                 ' NullReferenceException; with items but no explicit selection the first item
                 ' is used.
-                .Item("CVType") = CBOCVType.SelectedItem.Value.ToString
-                .Item("BusnDt") = LBLBusnDt.Text.ToString
-                .Item("CshrID") = LBLCshrID.Text.ToString
+                .Item("CVType") = CBOCVType.SelectedItem.Value
+                .Item("BusnDt") = LBLBusnDt.Text
+                .Item("CshrID") = LBLCshrID.Text
                 .Item("InsGrpID") = TTNInsGrpID.NumericValue
-                .Item("CyID") = CBOCyID.SelectedItem.Value.ToString
-                .Item("DBrID") = DTXTBrID.Text.ToString
-                ' These casts succeed only while TTtext derives from TextBox; otherwise
-                ' InvalidCastException is thrown and rethrown to the caller.
-                .Item("BrID") = CType(TXTBrID, System.Web.UI.WebControls.TextBox).Text.ToString
-                .Item("DOprID") = DTXTOprID.Text.ToString
-                .Item("OprID") = CType(TXTOprID, System.Web.UI.WebControls.TextBox).Text.ToString
-                .Item("DAcctID") = DTXTAcctID.Text.ToString
-                .Item("AcctID") = CType(TXTAcctID, System.Web.UI.WebControls.TextBox).Text.ToString
-                .Item("TokenNo") = CType(TXTTokenNum, System.Web.UI.WebControls.TextBox).Text.ToString
-                .Item("PrdID") = HDNPrdID.Value.ToString
+                .Item("CyID") = CBOCyID.SelectedItem.Value
+                .Item("DBrID") = DTXTBrID.Text
+                .Item("BrID") = TXTBrID.Text
+                .Item("DOprID") = DTXTOprID.Text
+                .Item("OprID") = TXTOprID.Text
+                .Item("DAcctID") = DTXTAcctID.Text
+                .Item("AcctID") = TXTAcctID.Text
+                .Item("TokenNo") = TXTTokenNum.Text
+                .Item("PrdID") = HDNPrdID.Value
             End With
 
             ''------- Control Table -------
@@ -355,7 +353,7 @@ Partial Public Class UL_CSHBusinessAct_Add
                     'If business controls tag is not a history or has some error, for business entities rows.
                 End If
                 ' The same hidden-field value is stored in both OprtnDet_GrdXml and OprtnDetl.
-                .Item("OprtnDet_GrdXml") = HDNOprtnDetl.Value.ToString
+                .Item("OprtnDet_GrdXml") = HDNOprtnDetl.Value
                 .Item("BOXML") = HDNBOXML.Value
                 .Item("CSHDenmDetl_GetDenMode") = DENCSHDenmDetl.GetDenMode() 'detail info for denom
                 .Item("HdrCnt") = TTBCSHBusnsAct.GetHdrCnt
@@ -367,13 +365,13 @@ Partial Public Class UL_CSHBusinessAct_Add
                 .Item("BusnColumns") = TTBCSHBusnsAct.BusnColumns
                 .Item("BusnHdnColumns") = TTBCSHBusnsAct.BusnHdnColumns
                 .Item("GetGridRowsCnt") = TTBCSHBusnsAct.GetGridRowsCnt
-                .Item("OprtnDetl") = HDNOprtnDetl.Value.ToString
-                .Item("OprtnName") = HDNOprtnName.Value.ToString
-                .Item("OprBrID") = HDNOprBrID.Value.ToString
-                .Item("TxnSrc") = HDNTxnSrc.Value.ToString
-                .Item("OprTag") = HDNOprTag.Value.ToString
-                .Item("CusID") = HdnCusID.Value.ToString
-                .Item("IsDenmReq") = HdnIsDenmReq.Value.ToString
+                .Item("OprtnDetl") = HDNOprtnDetl.Value
+                .Item("OprtnName") = HDNOprtnName.Value
+                .Item("OprBrID") = HDNOprBrID.Value
+                .Item("TxnSrc") = HDNTxnSrc.Value
+                .Item("OprTag") = HDNOprTag.Value
+                .Item("CusID") = HdnCusID.Value
+                .Item("IsDenmReq") = HdnIsDenmReq.Value
             End With
 
             '-----Control Definition-----
@@ -383,16 +381,16 @@ Partial Public Class UL_CSHBusinessAct_Add
             End If
 
             With dsFlds.Tables("TBLCONTROLDEF").Rows(0)
-                .Item("HDU_PK_ID") = HDN_HDU_PK_ID.Value.ToString
-                .Item("URL") = HDN_URL.Value.ToString
-                .Item("DynTlBrChange") = HdnDynTlBrChange.Value.ToString
-                .Item("DisableAll") = HDNDisableAll.Value.ToString
+                .Item("HDU_PK_ID") = HDN_HDU_PK_ID.Value
+                .Item("URL") = HDN_URL.Value
+                .Item("DynTlBrChange") = HdnDynTlBrChange.Value
+                .Item("DisableAll") = HDNDisableAll.Value
             End With
 
             'Table to maintain OM Specific Tasks 
             If dsFlds.Tables("TBLOMTASK").Rows.Count <= 0 Then
-                objRowAudit = dsFlds.Tables("TBLOMTASK").NewRow()
-                dsFlds.Tables("TBLOMTASK").Rows.Add(objRowAudit)
+                objRowOMTask = dsFlds.Tables("TBLOMTASK").NewRow()
+                dsFlds.Tables("TBLOMTASK").Rows.Add(objRowOMTask)
             End If
             ' The single TBLOMTASK row is guaranteed to exist before ProcClearOMTaskDS runs on
             ' the dataset.

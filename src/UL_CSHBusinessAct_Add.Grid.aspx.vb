@@ -60,7 +60,6 @@ Partial Public Class UL_CSHBusinessAct_Add
         Dim dsdenomCmpr As DataSet
         Try
             boolFind = False
-            dscomp = New DataSet
             ' The incoming XML must supply TxnAmount, AcctID, CyID, BrID, OprID, PrdID and Option,
             ' plus either OprtnName or DTXTAOprtnID. A missing column makes the row lookups throw.
             dscomp = objTdll.FnXMLToDS(strGetXML, "")
@@ -83,7 +82,7 @@ Partial Public Class UL_CSHBusinessAct_Add
 
             ' Merges the incoming rows into one grid row per account and currency. intrGrd counts
             ' the rows added so far, so Rows(intrGrd) is always the row just appended.
-            For intGrdCnt = 0 To CType(dscomp.Tables(0).Rows.Count - 1, Integer)
+            For intGrdCnt = 0 To dscomp.Tables(0).Rows.Count - 1
                 If dsGrdAdd.Tables(0).Rows.Count > 0 Then
                     boolFind = False
                     ' A blank TxnAmount is turned into "0" before the Double conversion, because
@@ -91,7 +90,7 @@ Partial Public Class UL_CSHBusinessAct_Add
                     If dscomp.Tables(0).Rows(intGrdCnt).Item("TxnAmount") = "" Then
                         dscomp.Tables(0).Rows(intGrdCnt).Item("TxnAmount") = "0"
                     End If
-                    For intCName = 0 To CType(dsGrdAdd.Tables(0).Rows.Count - 1, Integer)
+                    For intCName = 0 To dsGrdAdd.Tables(0).Rows.Count - 1
                         If dscomp.Tables(0).Rows(intGrdCnt)("AcctID") = dsGrdAdd.Tables(0).Rows(intCName)("AcctID") And dscomp.Tables(0).Rows(intGrdCnt)("CyID") = dsGrdAdd.Tables(0).Rows(intCName)("Cy") Then
                             dblAmount = CType(dscomp.Tables(0).Rows(intGrdCnt)("TxnAmount"), Double) + CType(dsGrdAdd.Tables(0).Rows(intCName)("Amount"), Double)
 
@@ -183,15 +182,14 @@ Partial Public Class UL_CSHBusinessAct_Add
             End With
 
 
-            dsAddGrd = New DataSet
             dsAddGrd = objTdll.FnXMLToDS(strGrdaddXML, "")
             ' Currency totals are rebuilt from the whole merged grid on every call, not only from
             ' the new rows. Example: grid rows USD 100, EUR 50 and USD 25 give two totals, USD 125
             ' and EUR 50.
-            For intrGrd = 0 To CType(dsAddGrd.Tables(0).Rows.Count - 1, Integer)
+            For intrGrd = 0 To dsAddGrd.Tables(0).Rows.Count - 1
                 If dsDenom.Tables(0).Rows.Count > 0 Then
                     boolFind = False
-                    For intDenCnt = 0 To CType(dsDenom.Tables(0).Rows.Count - 1, Integer)
+                    For intDenCnt = 0 To dsDenom.Tables(0).Rows.Count - 1
                         ' Amount is held as text, so each value must parse as a Double. An empty
                         ' Amount throws here.
                         If dsAddGrd.Tables(0).Rows(intrGrd).Item("Cy") = dsDenom.Tables(0).Rows(intDenCnt).Item("CyID") Then
@@ -220,7 +218,7 @@ Partial Public Class UL_CSHBusinessAct_Add
                     End With
                     intCName = intCName + 1
                 Else
-                    For int1 = 0 To CType(dsDenom.Tables(0).Rows.Count - 1, Integer)
+                    For int1 = 0 To dsDenom.Tables(0).Rows.Count - 1
                         If dsAddGrd.Tables(0).Rows(intrGrd).Item("Cy") = dsDenom.Tables(0).Rows(int1).Item("CyID") Then
                             dsDenom.Tables(0).Rows(int1).Item("Amount") = CType(dsDenom.Tables(0).Rows(int1).Item("Amount"), Double) + CType(dsAddGrd.Tables(0).Rows(intrGrd).Item("Amount"), Double)
                             ' DenAmt goes back to 0 each time a currency's total grows. Any
@@ -317,9 +315,8 @@ Partial Public Class UL_CSHBusinessAct_Add
             ElseIf hdnBOXML.Value = "" Then
                 hdnBOXML.Value = TTBCSHBusnsAct.GetXML
             Else
-                hdnBOXML.Value = hdnBOXML.Value.ToString & "|" & TTBCSHBusnsAct.GetXML.ToString
+                hdnBOXML.Value = hdnBOXML.Value & "|" & TTBCSHBusnsAct.GetXML
             End If
-            dscomp = New DataSet
             dscomp = objTdll.FnXMLToDS(TTBCSHBusnsAct.GetXML, "")
 
             dsGrdAdd = New DataSet
@@ -338,13 +335,13 @@ Partial Public Class UL_CSHBusinessAct_Add
                 .Add("GrdRecStatus", Type.GetType("System.String"))
             End With
 
-            For intGrdCnt = 0 To CType(dscomp.Tables(0).Rows.Count - 1, Integer)
+            For intGrdCnt = 0 To dscomp.Tables(0).Rows.Count - 1
                 If dsGrdAdd.Tables(0).Rows.Count > 0 Then
                     boolFind = False
                     If dscomp.Tables(0).Rows(intGrdCnt).Item("TxnAmount") = "" Then
                         dscomp.Tables(0).Rows(intGrdCnt).Item("TxnAmount") = "0"
                     End If
-                    For intCName = 0 To CType(dsGrdAdd.Tables(0).Rows.Count - 1, Integer)
+                    For intCName = 0 To dsGrdAdd.Tables(0).Rows.Count - 1
                         If dscomp.Tables(0).Rows(intGrdCnt)("AcctID") = dsGrdAdd.Tables(0).Rows(intCName)("AcctID") And dscomp.Tables(0).Rows(intGrdCnt)("CyID") = dsGrdAdd.Tables(0).Rows(intCName)("Cy") Then
                             dblAmount = CType(dscomp.Tables(0).Rows(intGrdCnt)("TxnAmount"), Double) + CType(dsGrdAdd.Tables(0).Rows(intCName)("Amount"), Double)
 
@@ -403,7 +400,7 @@ Partial Public Class UL_CSHBusinessAct_Add
                 If hdnOprtnDetl.Value = "<NewDataSet/>" Then
                     hdnOprtnDetl.Value = "<NewDataSet>" & strgrdAddval
                 Else
-                    hdnOprtnDetl.Value = (hdnOprtnDetl.Value.ToString).Replace("</NewDataSet>", strgrdAddval)
+                    hdnOprtnDetl.Value = hdnOprtnDetl.Value.Replace("</NewDataSet>", strgrdAddval)
                 End If
 
             End If
@@ -424,12 +421,11 @@ Partial Public Class UL_CSHBusinessAct_Add
             End With
 
 
-            dsAddGrd = New DataSet
             dsAddGrd = objTdll.FnXMLToDS(hdnOprtnDetl.Value, "")
-            For intrGrd = 0 To CType(dsAddGrd.Tables(0).Rows.Count - 1, Integer)
+            For intrGrd = 0 To dsAddGrd.Tables(0).Rows.Count - 1
                 If dsDenom.Tables(0).Rows.Count > 0 Then
                     boolFind = False
-                    For intDenCnt = 0 To CType(dsDenom.Tables(0).Rows.Count - 1, Integer)
+                    For intDenCnt = 0 To dsDenom.Tables(0).Rows.Count - 1
                         If dsAddGrd.Tables(0).Rows(intrGrd).Item("Cy") = dsDenom.Tables(0).Rows(intDenCnt).Item("CyID") Then
                             dblAmount = CType(dsAddGrd.Tables(0).Rows(intrGrd).Item("Amount"), Double) + dblAmount
                             boolFind = True
@@ -454,7 +450,7 @@ Partial Public Class UL_CSHBusinessAct_Add
                     End With
                     intCName = intCName + 1
                 Else
-                    For int1 = 0 To CType(dsDenom.Tables(0).Rows.Count - 1, Integer)
+                    For int1 = 0 To dsDenom.Tables(0).Rows.Count - 1
                         If dsAddGrd.Tables(0).Rows(intrGrd).Item("Cy") = dsDenom.Tables(0).Rows(int1).Item("CyID") Then
                             dsDenom.Tables(0).Rows(int1).Item("Amount") = CType(dsDenom.Tables(0).Rows(int1).Item("Amount"), Double) + CType(dsAddGrd.Tables(0).Rows(intrGrd).Item("Amount"), Double)
                             dsDenom.Tables(0).Rows(int1).Item("DenAmt") = 0
@@ -464,15 +460,15 @@ Partial Public Class UL_CSHBusinessAct_Add
             Next
             DENCSHDenmDetl.DenomDet = objTdll.FnXMLInAttrFrmt(dsDenom)
             FnGridLoad()
-            Dim strVal1, strVal2 As String
+            Dim strActualApp, strDeletedRec As String
             TTBCSHBusnsAct.GetXML = ""
             ' These two values are read before Clear and written back after it, so they survive
             ' the reset of the business options control.
-            strVal1 = TTBCSHBusnsAct.GetActualApp
-            strVal2 = TTBCSHBusnsAct.GetDeletedRec
+            strActualApp = TTBCSHBusnsAct.GetActualApp
+            strDeletedRec = TTBCSHBusnsAct.GetDeletedRec
             TTBCSHBusnsAct.Clear()
-            TTBCSHBusnsAct.GetActualApp = strVal1
-            TTBCSHBusnsAct.GetDeletedRec = strVal2
+            TTBCSHBusnsAct.GetActualApp = strActualApp
+            TTBCSHBusnsAct.GetDeletedRec = strDeletedRec
 
             TXTAcctID.Text = ""
             DTXTAcctID.Text = ""
@@ -516,7 +512,6 @@ Partial Public Class UL_CSHBusinessAct_Add
             If hdnOprtnDetl.Value <> "" Then
 
                 strBOXml = hdnOprtnDetl.Value
-                dsDelBO = New DataSet
                 dsDelBO = objTdll.FnXMLToDS(strBOXml, "")
                 ' Walks from the last row down so the remaining indexes stay valid if Delete takes
                 ' a row out of the collection.
@@ -525,7 +520,7 @@ Partial Public Class UL_CSHBusinessAct_Add
                     ' Grid rows carry the operation in OprtnID, while the batches in hdnBOXML
                     ' carry it in OprID. Both must be filtered so that every entry of the chosen
                     ' operation goes.
-                    If drBORw.Item("OprtnID") = TXTOprID.Text.ToString() Then
+                    If drBORw.Item("OprtnID") = TXTOprID.Text Then
                         drBORw.Delete()
                     End If
                 Next
@@ -548,13 +543,12 @@ Partial Public Class UL_CSHBusinessAct_Add
                 Dim strtemp() As String = hdnBOXML.Value.Split("|")
 
                 hdnBOXML.Value = ""
-                dsCancBO = New DataSet
                 Dim i As Integer
                 For i = 0 To strtemp.Length - 1
                     dsCancBO = objTdll.FnXMLToDS(strtemp(i), "")
                     For intCtr = dsCancBO.Tables(0).Rows.Count - 1 To 0 Step -1
                         drBORw = dsCancBO.Tables(0).Rows(intCtr)
-                        If drBORw.Item("OprID") = TXTOprID.Text.ToString() Then
+                        If drBORw.Item("OprID") = TXTOprID.Text Then
                             drBORw.Delete()
                         End If
                     Next

@@ -96,8 +96,8 @@ Partial Public Class UL_CSHBusinessAct_Add
     Private Function FnGetIt()
         Try
             Dim StrInput As String
-            Dim ClsArrGetIt As New Collection
-            StrInput = CStr(Request.Form("txtGetIt")).ToUpper
+            Dim ClsArrGetIt As Collection
+            StrInput = Request.Form("txtGetIt").ToUpper
             ClsArrGetIt = objUIFunctions.FnGetItCommon(StrInput, FnRetPageHdnVal((HdnPageQryStrVal.Value), 2), Session("evUsrId"), Session("evJobRole"))
             If IsNothing(ClsArrGetIt) Then
                 SetFocus("txtGetIt")
@@ -323,12 +323,10 @@ Partial Public Class UL_CSHBusinessAct_Add
         Try
             Dim objXdoc As New System.Xml.XmlDocument
             Dim objXNodeList As System.Xml.XmlNodeList
-            Dim Strvalue As String
             objXdoc.LoadXml(Str)
             objXNodeList = objXdoc.GetElementsByTagName(TagName)
             If objXNodeList.Count > 0 Then
-                Strvalue = objXNodeList.Item(0).InnerXml
-                FnGetTagValue = Strvalue
+                FnGetTagValue = objXNodeList.Item(0).InnerXml
                 Exit Function
             End If
             FnGetTagValue = ""
@@ -346,7 +344,7 @@ Partial Public Class UL_CSHBusinessAct_Add
     ''' <remarks>To get the value for a screen variable that is maintained in the hidden pagequerystring value</remarks>
     Private Function FnRetPageHdnVal(ByVal Value As String, ByVal ForMenuOrScreenOrPathOrRights As Integer) As String
         Try
-            Dim TmpStrArry(4) As String
+            Dim TmpStrArry() As String
             TmpStrArry = Split(Value, "|")
             If TmpStrArry.Length >= ForMenuOrScreenOrPathOrRights Then
                 Return TmpStrArry(ForMenuOrScreenOrPathOrRights - 1)
@@ -364,11 +362,9 @@ Partial Public Class UL_CSHBusinessAct_Add
     ''' <returns>Returns the record Id of UnAuthorised Record to fetch </returns>
     Private Function FnGetUnAuthorizedId(ByVal ScrId As String, ByVal KeyFields As String)
         Try
-            Dim StrArry(2) As String
             Dim StrUNQID As String
             StrUNQID = CStr(Session("UNQID"))
-            StrArry = objUIFunctions.FnGetUnAuthorizedId(StrUNQID, ScrId, KeyFields)
-            Return StrArry
+            Return objUIFunctions.FnGetUnAuthorizedId(StrUNQID, ScrId, KeyFields)
         Catch
             Throw
         End Try
@@ -379,27 +375,27 @@ Partial Public Class UL_CSHBusinessAct_Add
     ''' </summary>
     Private Function FnInitScrSessions()
         Try
-            Dim StrScrName As String
-            StrScrName = HdnPageQryStrVal.Value
+            Dim StrPageQryStr As String
+            StrPageQryStr = HdnPageQryStrVal.Value
             If Not Request.QueryString("MID") = "" Then
                 HdnPageQryStrVal.Value = Request.QueryString("MID") + "|"
             Else
-                HdnPageQryStrVal.Value = FnRetPageHdnVal(StrScrName, 1) + "|"
+                HdnPageQryStrVal.Value = FnRetPageHdnVal(StrPageQryStr, 1) + "|"
             End If
             If Not Request.QueryString("SCR") = "" Then
                 HdnPageQryStrVal.Value = HdnPageQryStrVal.Value + Request.QueryString("SCR") + "|"
             Else
-                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value + FnRetPageHdnVal(StrScrName, 2) + "|"
+                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value + FnRetPageHdnVal(StrPageQryStr, 2) + "|"
             End If
             If Not Request.QueryString("MPT") = "" Then
                 HdnPageQryStrVal.Value = HdnPageQryStrVal.Value + Request.QueryString("MPT") + "|"
             Else
-                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value + FnRetPageHdnVal(StrScrName, 3) + "|"
+                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value + FnRetPageHdnVal(StrPageQryStr, 3) + "|"
             End If
             If Not Request.QueryString("ACR") = "" Then
                 HdnPageQryStrVal.Value = HdnPageQryStrVal.Value + Request.QueryString("ACR")
             Else
-                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value + FnRetPageHdnVal(StrScrName, 4)
+                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value + FnRetPageHdnVal(StrPageQryStr, 4)
             End If
 
             If FnRetPageHdnVal(HdnPageQryStrVal.Value, 4) <> "" Then

@@ -131,7 +131,7 @@ Partial Public Class UL_CSHBusinessAct_Add
                         Session.Remove("BtnTriggered")
                         Session.Remove("PrntIDs")
                         ' The operation tag and toolbar action come from session keys prefixed
-                        ' with this page's caption value. Page_PreRender removes those keys
+                        ' with this page's screen id. Page_PreRender removes those keys
                         ' afterwards, so they must be read here on the first load.
                         FnChangeColValues("evOprtnTag", Session(FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) + "PrntTlBarAXN"), False)
 
@@ -213,18 +213,18 @@ Partial Public Class UL_CSHBusinessAct_Add
     Private Sub Page_PreRender(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.PreRender
         Try
             Dim strPageStatus As String
-            Dim StrPageCaption As String
-            StrPageCaption = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
+            Dim StrScrId As String
+            StrScrId = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
 
 
             ' These page-prefixed keys are only needed during the first load. Clearing them
             ' stops a later first load from replaying an old parent action.
             If Not IsPostBack Then
-                If Not Session(StrPageCaption + "PrntTlBarAXN") Is Nothing Then
-                    Session.Remove(StrPageCaption + "PrntTlBarAXN")
+                If Not Session(StrScrId + "PrntTlBarAXN") Is Nothing Then
+                    Session.Remove(StrScrId + "PrntTlBarAXN")
                 End If
-                If Not Session(StrPageCaption + "CALLED") Is Nothing Then
-                    Session.Remove(StrPageCaption + "CALLED")
+                If Not Session(StrScrId + "CALLED") Is Nothing Then
+                    Session.Remove(StrScrId + "CALLED")
                 End If
             End If
             ' FnExecuteTask(True) runs only when no "ExecuteTask" script has been registered

@@ -54,9 +54,9 @@ Partial Public Class UL_CSHBusinessAct_Add
         Try
 
             Session("Img_Purpose") = "A"
-            Session("Img_BrID") = CType(TXTBrID, TextBox).Text
+            Session("Img_BrID") = TXTBrID.Text
             Session("Img_PrdID") = HDNPrdID.Value
-            Session("Img_AcctID") = CType(TXTAcctID, TextBox).Text
+            Session("Img_AcctID") = TXTAcctID.Text
             Session("Img_CusID") = HdnCusID.Value
             Dim enableScript As String = "<script language='javascript'>" & _
                    "var objAdd=new Object();objAdd=window.open(""/Includes/UL_ImageDetl_Add.aspx"",'Image','height=450," & _
@@ -156,13 +156,13 @@ Partial Public Class UL_CSHBusinessAct_Add
         End Try
     End Sub
     Private Sub ProcBtnUp()
-        Dim objOM As New DataSet
-        Dim strMnuLink, strMnuLinkHref, strMnuCllr, strMnuPth, strMnuType As String
+        Dim objOM As DataSet
+        Dim strMnuLink, strMnuLinkHref, strMnuCllr, strSavePageQryStrVal, strMnuType As String
         Try
             objOM = ObjOmMgr.FnGetUpMenuDetl(FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) + Session("evUsrId") + Now.TimeOfDay.ToString, FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Session("evUsrId"), Session("evJobRole"))
             If objOM.Tables.Count > 0 AndAlso objOM.Tables(0).Rows.Count > 0 Then
                 Dim dr As DataRow = objOM.Tables(0).Rows(0)
-                strMnuPth = HdnPageQryStrVal.Value
+                strSavePageQryStrVal = HdnPageQryStrVal.Value
                 HdnPageQryStrVal.Value = FnChkDBNull(dr("MId"), "String") + "|"
                 HdnPageQryStrVal.Value += FnChkDBNull(dr("ScrId"), "String") + "|"
                 HdnPageQryStrVal.Value += FnChkDBNull(dr("MenuPath"), "String") + "|"
@@ -177,7 +177,7 @@ Partial Public Class UL_CSHBusinessAct_Add
                                                  "&SCR=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) & _
                                                  "&MPT=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
                 End If
-                HdnPageQryStrVal.Value = strMnuPth
+                HdnPageQryStrVal.Value = strSavePageQryStrVal
                 dr = Nothing
                 strMnuCllr = "<SCRIPT language='javascript'>FnLinkUp('" & strMnuLink & "')</SCRIPT>"
                 RegisterStartupScript("UpMenu", strMnuCllr)
@@ -187,13 +187,13 @@ Partial Public Class UL_CSHBusinessAct_Add
         End Try
     End Sub
     Private Sub ProcBtnClose()
-        Dim objOM As New DataSet
-        Dim strMnuLink, strMnuLinkHref, strMnuCllr, strMnuPth, strMnuType As String
+        Dim objOM As DataSet
+        Dim strMnuLink, strMnuLinkHref, strMnuCllr, strSavePageQryStrVal, strMnuType As String
         Try
             objOM = ObjOmMgr.FnGetTopMenuDetl(FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) + Session("evUsrId") + Now.TimeOfDay.ToString, FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Session("evUsrId"), Session("evJobRole"))
             If objOM.Tables.Count > 0 AndAlso objOM.Tables(0).Rows.Count > 0 Then
                 Dim dr As DataRow = objOM.Tables(0).Rows(0)
-                strMnuPth = HdnPageQryStrVal.Value
+                strSavePageQryStrVal = HdnPageQryStrVal.Value
                 HdnPageQryStrVal.Value = FnChkDBNull(dr("MId"), "String") + "|"
                 HdnPageQryStrVal.Value += FnChkDBNull(dr("ScrId"), "String") + "|"
                 HdnPageQryStrVal.Value += FnChkDBNull(dr("MenuPath"), "String") + "|"
@@ -208,7 +208,7 @@ Partial Public Class UL_CSHBusinessAct_Add
                                                  "&SCR=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) & _
                                                  "&MPT=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
                 End If
-                HdnPageQryStrVal.Value = strMnuPth
+                HdnPageQryStrVal.Value = strSavePageQryStrVal
                 dr = Nothing
                 strMnuCllr = "<SCRIPT language='javascript'>FnLinkUp('" & strMnuLink & "')</SCRIPT>"
                 RegisterStartupScript("CloseMenu", strMnuCllr)
@@ -308,8 +308,8 @@ Partial Public Class UL_CSHBusinessAct_Add
 
     Private Sub ProcDraftAction()
         Try
-            Dim strDraftDataFromDB = FnSaveValues()
-            If strDraftDataFromDB <> "-1" Then
+            Dim strRetValue = FnSaveValues()
+            If strRetValue <> "-1" Then
                 FnShowMsgPage(ToolTxt.Value.Trim, False)
                 Exit Sub
             Else
@@ -326,8 +326,8 @@ Partial Public Class UL_CSHBusinessAct_Add
 
     Private Sub ProcGetHistoryAction()
         Try
-            Dim strDraftDataFromDB = FnGetHistoryValues()
-            If strDraftDataFromDB <> "-1" Then
+            Dim strRetValue = FnGetHistoryValues()
+            If strRetValue <> "-1" Then
                 FnShowMsgPage(ToolTxt.Value.Trim, False)
                 Exit Sub
             Else
@@ -344,8 +344,8 @@ Partial Public Class UL_CSHBusinessAct_Add
 
     Private Sub ProcGetDraftAction()
         Try
-            Dim strDraftDataFromDB = FnGetDraftValues()
-            If strDraftDataFromDB <> "-1" Then
+            Dim strRetValue = FnGetDraftValues()
+            If strRetValue <> "-1" Then
                 FnShowMsgPage(ToolTxt.Value.Trim, False)
                 Exit Sub
             Else
@@ -363,8 +363,8 @@ Partial Public Class UL_CSHBusinessAct_Add
 
     Private Sub ProcGetUnauthorised()
         Try
-            Dim strDraftDataFromDB = FnGetUnauthorised()
-            If strDraftDataFromDB <> "-1" Then
+            Dim strRetValue = FnGetUnauthorised()
+            If strRetValue <> "-1" Then
                 FnShowMsgPage(ToolTxt.Value.Trim, False)
                 Exit Sub
             Else
@@ -383,8 +383,8 @@ Partial Public Class UL_CSHBusinessAct_Add
     End Sub
     Private Sub ProcApprovalAction()
         Try
-            Dim strDraftDataFromDB = FnSaveValues()
-            If strDraftDataFromDB <> "-1" Then
+            Dim strRetValue = FnSaveValues()
+            If strRetValue <> "-1" Then
                 FnShowMsgPage(ToolTxt.Value.Trim, False)
                 Exit Sub
             Else
@@ -401,8 +401,8 @@ Partial Public Class UL_CSHBusinessAct_Add
 
     Private Sub ProcRejectAction()
         Try
-            Dim strDraftDataFromDB = FnSaveValues()
-            If strDraftDataFromDB <> "-1" Then
+            Dim strRetValue = FnSaveValues()
+            If strRetValue <> "-1" Then
                 FnShowMsgPage(ToolTxt.Value.Trim, False)
                 Exit Sub
             Else
@@ -420,8 +420,8 @@ Partial Public Class UL_CSHBusinessAct_Add
 
     Private Sub ProcConfirmAction()
         Try
-            Dim strDraftDataFromDB = FnSaveValues()
-            If strDraftDataFromDB <> "-1" Then
+            Dim strRetValue = FnSaveValues()
+            If strRetValue <> "-1" Then
                 FnShowMsgPage(ToolTxt.Value.Trim, False)
                 Exit Sub
             Else

@@ -47,18 +47,16 @@ Partial Public Class UL_CSHBusinessAct_Add
             ' Positions 1 to 4 of the hidden query value are passed back unchanged in every
             ' redirect as MID, SCR, MPT and ACR. The screen code also prefixes the session key
             ' that carries the chosen action to the add page.
-            Dim strPageHeaderVal As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1) ''Mediscreen
+            Dim strMnuIdVal As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1) ''Mediscreen
             Dim strScreenCodeVal As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) ''SCRSSCITMTYM
             Dim strMAPTNValue As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 3) ''MAPTN00000
 
             Dim strACRNCODE As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 4)
 
-            Dim RefIntVal As String
-            RefIntVal = Action
-            Select Case RefIntVal
+            Select Case Action
                 Case "F"
                     If blnFrmShowMsg = False Then
-                        ' Each audit row holds the screen header value and today's date without a
+                        ' Each audit row holds the menu id and today's date without a
                         ' time, formatted with Global_asax.DateFormat. The label written is a
                         ' word, not the letter; for example "A" is recorded as "Approval".
                         objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), _
@@ -77,9 +75,9 @@ Partial Public Class UL_CSHBusinessAct_Add
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage = True Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strPageHeaderVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strMnuIdVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strPageHeaderVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strMnuIdVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue, False)
                         End If
                     Else
                         ' Draft and Confirm are the only actions that pass True as the third
@@ -107,9 +105,9 @@ Partial Public Class UL_CSHBusinessAct_Add
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage = True Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strPageHeaderVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strMnuIdVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strPageHeaderVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strMnuIdVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action, False)
@@ -126,9 +124,9 @@ Partial Public Class UL_CSHBusinessAct_Add
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage = True Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strPageHeaderVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strMnuIdVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strPageHeaderVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strMnuIdVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action, False)
@@ -146,9 +144,9 @@ Partial Public Class UL_CSHBusinessAct_Add
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage = True Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strPageHeaderVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strMnuIdVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strPageHeaderVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strMnuIdVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action, False)
@@ -165,7 +163,7 @@ Partial Public Class UL_CSHBusinessAct_Add
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage = False Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strPageHeaderVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strMnuIdVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue, False)
                             ' A non-child page in view mode has already stored its columns and
                             ' session fields above. It leaves here and skips the final store at
                             ' the end.
@@ -198,9 +196,9 @@ Partial Public Class UL_CSHBusinessAct_Add
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage = True Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strPageHeaderVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strMnuIdVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strPageHeaderVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strMnuIdVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action, True)
@@ -217,9 +215,9 @@ Partial Public Class UL_CSHBusinessAct_Add
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage = True Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strPageHeaderVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strMnuIdVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strPageHeaderVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strMnuIdVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action, False)
@@ -236,9 +234,9 @@ Partial Public Class UL_CSHBusinessAct_Add
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage = True Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strPageHeaderVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strMnuIdVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strPageHeaderVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strMnuIdVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action, False)
@@ -255,9 +253,9 @@ Partial Public Class UL_CSHBusinessAct_Add
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage = True Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strPageHeaderVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strMnuIdVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strPageHeaderVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strMnuIdVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue, False)
                         End If
                     Else
                         ' Clear does not change evOprtnTag outside view mode, so the previous tag
@@ -282,9 +280,9 @@ Partial Public Class UL_CSHBusinessAct_Add
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage = True Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strPageHeaderVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strMnuIdVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strPageHeaderVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strMnuIdVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action, False)
@@ -301,9 +299,9 @@ Partial Public Class UL_CSHBusinessAct_Add
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage = True Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strPageHeaderVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strMnuIdVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strPageHeaderVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strMnuIdVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action, False)
@@ -320,9 +318,9 @@ Partial Public Class UL_CSHBusinessAct_Add
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage = True Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strPageHeaderVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strMnuIdVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strPageHeaderVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strMnuIdVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action, False)
@@ -339,9 +337,9 @@ Partial Public Class UL_CSHBusinessAct_Add
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage = True Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strPageHeaderVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strMnuIdVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strPageHeaderVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & strACRNCODE & "&MID=" & strMnuIdVal & "&SCR=" & strScreenCodeVal & "&MPT=" & strMAPTNValue, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action, False)

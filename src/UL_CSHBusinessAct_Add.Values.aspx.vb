@@ -257,7 +257,6 @@ Partial Public Class UL_CSHBusinessAct_Add
                 AryListVal = FnSplit(FnRtnColValue("evOMSessionValue"), ",")
                 For Rowcnt = 0 To AryListVal.Length - 1
                     If AryListVal(Rowcnt) <> "" Then
-                        ReDim SessVarival(2)
                         SessVarival = FnSplit(AryListVal(Rowcnt), "|")
                         If SessVarival.Length > 1 And SessVarival(0) <> "" Then
                             Session(SessVarival(0)) = SessVarival(1)
@@ -272,9 +271,7 @@ Partial Public Class UL_CSHBusinessAct_Add
     Private Function FnSplit(ByVal Value As String, ByVal Splitter As String) As String()
 
         Try
-            Dim sStr() As String
-            sStr = Split(Value, Splitter)
-            Return sStr
+            Return Split(Value, Splitter)
         Catch
             Throw
         End Try
@@ -340,14 +337,14 @@ Partial Public Class UL_CSHBusinessAct_Add
             Dim dsGetType As DataSet
             Dim intRow As Integer
             Dim intLoop As Integer
-            Dim strErrorMsg As String = "<Select>"
+            Dim strCmbText As String = "<Select>"
             Dim strCmbValue As String = ""
 
             FnChangeColValues("evDateTime", Format(Now.Date, Global_asax.DateFormat) & "  " & Now.TimeOfDay.ToString(), False)
 
             dsGetType = objTdll.FnXMLToDS(objOMan.FnRtnListItem(strPurpose, objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg)), "")
             If Not IsNothing(ctrlName.SelectedItem) Then
-                strErrorMsg = ctrlName.SelectedItem.Text
+                strCmbText = ctrlName.SelectedItem.Text
                 strCmbValue = ctrlName.SelectedItem.Value
             End If
             ctrlName.Items.Clear()
@@ -380,11 +377,11 @@ Partial Public Class UL_CSHBusinessAct_Add
     ''' DenAmt is always "0" and TxnType comes from the first row seen for that currency. Nothing is
     ''' built unless denomination is required and a CyDenom is passed.
     ''' </summary>
-    Private Function FnFormDenomXML(ByVal strBOCtrl As TTBusnOptions, Optional ByVal strDenom As CyDenom = Nothing)
+    Private Function FnFormDenomXML(ByVal objBOCtrl As TTBusnOptions, Optional ByVal objDenom As CyDenom = Nothing)
 
         Try
-            Dim dsXML As New DataSet
-            Dim dsDetails As New DataSet
+            Dim dsXML As DataSet
+            Dim dsDetails As DataSet
             Dim drDenom As DataRow
             Dim dcDenom As DataColumnCollection
             Dim intCount As Integer
@@ -393,11 +390,9 @@ Partial Public Class UL_CSHBusinessAct_Add
             Dim blnCyDtls As Boolean
             Dim dblTotal As Double
 
-            dsXML = New DataSet
-            dsDetails = New DataSet
 
-            If strBOCtrl.IsDenomReq = TTBusnOptions.TTYesNo.Yes And Not IsNothing(strDenom) Then
-                If strBOCtrl.GetXML <> "" Then
+            If objBOCtrl.IsDenomReq = TTBusnOptions.TTYesNo.Yes And Not IsNothing(objDenom) Then
+                If objBOCtrl.GetXML <> "" Then
                     dsDetails = New DataSet
                     dsDetails.Tables.Add("Table")
                     dcDenom = dsDetails.Tables(0).Columns
@@ -412,7 +407,7 @@ Partial Public Class UL_CSHBusinessAct_Add
                         .Add("TxnType", System.Type.GetType("System.String"))
                     End With
 
-                    dsXML = objTdll.FnXMLToDS(strBOCtrl.GetXML, "")
+                    dsXML = objTdll.FnXMLToDS(objBOCtrl.GetXML, "")
 
                     If dsXML.Tables.Count > 0 Then
                         For intCount = 0 To dsXML.Tables(0).Rows.Count - 1
@@ -458,7 +453,7 @@ Partial Public Class UL_CSHBusinessAct_Add
                             End If
                         Next
 
-                        strDenom.DenomDet = objTdll.FnXMLInAttrFrmt(dsDetails)
+                        objDenom.DenomDet = objTdll.FnXMLInAttrFrmt(dsDetails)
                     End If
                 End If
             End If
@@ -470,25 +465,24 @@ Partial Public Class UL_CSHBusinessAct_Add
     ''' Rewrites column attributes of the first table as child elements. Blank or whitespace input
     ''' returns "".
     ''' </summary>
-    Private Function FnChangeAttribute(ByVal HdnCtlName As String) As String
+    Private Function FnChangeAttribute(ByVal StrXML As String) As String
         Dim dsHdnCtlName As DataSet
         Dim dcHdnCtlName As DataColumn
 
         Try
-            If Trim(HdnCtlName) <> "" Then
-                dsHdnCtlName = New DataSet
-                dsHdnCtlName = objTdll.FnXMLToDS(HdnCtlName, "")
+            If Trim(StrXML) <> "" Then
+                dsHdnCtlName = objTdll.FnXMLToDS(StrXML, "")
 
                 For Each dcHdnCtlName In dsHdnCtlName.Tables(0).Columns
                     dcHdnCtlName.ColumnMapping = MappingType.Element
                 Next
 
-                HdnCtlName = dsHdnCtlName.Tables(0).DataSet.GetXml
+                StrXML = dsHdnCtlName.Tables(0).DataSet.GetXml
             Else
-                HdnCtlName = ""
+                StrXML = ""
             End If
 
-            Return HdnCtlName
+            Return StrXML
         Catch
             Throw
         End Try
@@ -517,22 +511,20 @@ Partial Public Class UL_CSHBusinessAct_Add
             For intRow = 3 To AryLstKeyVal.Length - 1
                 Select Case intRow
                     Case 3
-                        HDNOprBrID.Value = AryLstKeyVal(3).ToString()
+                        HDNOprBrID.Value = AryLstKeyVal(3)
                     Case 4 '' -->INCLUDEINHOMECCY
-                        FnSetBlnValue(CHKChkForIDH, AryLstKeyVal(4).ToString())
+                        FnSetBlnValue(CHKChkForIDH, AryLstKeyVal(4))
                     Case 5 '' -->OPRACCID
                     Case 6 '' -->OPRID
-                        TXTOprID.Text = AryLstKeyVal(6).ToString()
+                        TXTOprID.Text = AryLstKeyVal(6)
                     Case 7 '' -->BUSNDT
-                        LBLBusnDt.Text = AryLstKeyVal(7).ToString()
+                        LBLBusnDt.Text = AryLstKeyVal(7)
                     Case 8 '' -->INSGRPID
-                        TTNInsGrpID.Text = AryLstKeyVal(8).ToString()
+                        TTNInsGrpID.Text = AryLstKeyVal(8)
                 End Select
             Next
 
-            dsRtnValue = New DataSet
 
-            ReDim strKeyFields(2)
 
             ' Uses the four key fields just set from KeyWords. Element 1 of the returned array
             ' holds the record XML.
