@@ -147,14 +147,14 @@ Partial Public Class UL_CSHBusinessAct_Add
         Try
             Dim X As Integer
             Dim Y As Integer
-            Dim TmpStr As Object
+            Dim OldVal As Object
             Y = UBound(ColnEntVar)
             For X = 0 To Y
                 If ColnEntVar(X)("NAME") = ItemName Then
-                    TmpStr = ColnEntVar(X)("INNERTEXT")
+                    OldVal = ColnEntVar(X)("INNERTEXT")
                     ColnEntVar(X).Remove(("INNERTEXT"))
                     If Append Then
-                        ColnEntVar(X).Add((TmpStr + ItemValue), ("INNERTEXT"))
+                        ColnEntVar(X).Add((OldVal + ItemValue), ("INNERTEXT"))
                     Else
                         ColnEntVar(X).Add(ItemValue, ("INNERTEXT"))
                     End If

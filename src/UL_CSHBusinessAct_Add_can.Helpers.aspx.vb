@@ -156,19 +156,19 @@ Partial Class UL_CSHBusinessAct_Add_can
 #End Region
 #Region "Collection Entries storage Func"
     Public Function FnChangeColValues(ByVal ItemName As String, ByVal ItemValue As String, Optional ByVal Append As Boolean = False)
-        Dim loopvar As Integer, EndVar As Integer, temp
+        Dim loopvar As Integer, EndVar As Integer, OldVal
         Try
             ' UBound throws when ColnEntVar is Nothing, unlike FnRtnColValue, which checks for it.
             EndVar = UBound(ColnEntVar)
             For loopvar = 0 To EndVar
                 If ColnEntVar(loopvar)("NAME") = ItemName Then
-                    temp = ColnEntVar(loopvar)("INNERTEXT")
+                    OldVal = ColnEntVar(loopvar)("INNERTEXT")
                     ' A VB Collection item cannot be replaced in place, so INNERTEXT is removed
                     ' and added again under the same key. Every entry with a matching NAME is
                     ' changed, not only the first.
                     ColnEntVar(loopvar).Remove("INNERTEXT")
                     If Append Then
-                        ColnEntVar(loopvar).Add(temp + ItemValue, "INNERTEXT")
+                        ColnEntVar(loopvar).Add(OldVal + ItemValue, "INNERTEXT")
                     Else
                         ColnEntVar(loopvar).Add(ItemValue, "INNERTEXT")
                     End If

@@ -46,16 +46,16 @@ Partial Public Class UL_CashClosure_Add
 
     Public Function FnChangeColValues(ByVal ItemName As String, ByVal ItemValue As String, Optional ByVal Append As Boolean = False)
         Try
-            Dim strColValueTmp As Object
+            Dim OldVal As Object
             Dim UB As Integer
             Dim I As Integer
             UB = UBound(ColnEntVar)
             For I = 0 To UB
                 If ColnEntVar(I)("NAME") = ItemName Then
-                    strColValueTmp = ColnEntVar(I)("INNERTEXT")
+                    OldVal = ColnEntVar(I)("INNERTEXT")
                     ColnEntVar(I).Remove("INNERTEXT")
                     If Append = True Then
-                        ColnEntVar(I).Add(strColValueTmp + ItemValue, "INNERTEXT")
+                        ColnEntVar(I).Add(OldVal + ItemValue, "INNERTEXT")
                     Else
                         ColnEntVar(I).Add(ItemValue, "INNERTEXT")
                     End If

@@ -79,11 +79,11 @@ Partial Public Class UL_CashOpening_Add
             BkpCntr = UBound(ColnEntVar)
             For Cntr = 0 To BkpCntr
                 If ColnEntVar(Cntr)("NAME") = ItemName Then
-                    Dim OldValue
-                    OldValue = ColnEntVar(Cntr)("INNERTEXT")
+                    Dim OldVal
+                    OldVal = ColnEntVar(Cntr)("INNERTEXT")
                     ColnEntVar(Cntr).Remove("INNERTEXT")
                     If Append = True Then
-                        ColnEntVar(Cntr).Add(OldValue + ItemValue, "INNERTEXT")
+                        ColnEntVar(Cntr).Add(OldVal + ItemValue, "INNERTEXT")
                     Else
                         ColnEntVar(Cntr).Add(ItemValue, "INNERTEXT")
                     End If
