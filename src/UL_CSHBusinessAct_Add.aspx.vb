@@ -99,7 +99,7 @@ Partial Public Class UL_CSHBusinessAct_Add
     Dim objUIFunctions As New clsUIFunctions
     Dim StrSeperator As String = objUIFunctions.FnGetDelimiter("GetIt")
     ''' <summary>
-    ''' dsXML starts as an empty DataSet, whereas dsFlds below stays Nothing until assigned.
+    ''' dsXML starts as an empty DataSet, whereas dsFlds (declared with the actions) stays Nothing until assigned.
     ''' </summary>
     Dim dsXML As New DataSet
     ''' <summary>
