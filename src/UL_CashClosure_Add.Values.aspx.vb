@@ -280,7 +280,7 @@ Partial Public Class UL_CashClosure_Add
             ' Does nothing unless denominations are required, a CyDenom is passed and the control
             ' has XML. Without a CyDenom, as at the call in ProcRetKeyFldValFrmSes, nothing is
             ' built.
-            If objBOCtrl.IsDenomReq = TTBusnOptions.TTYesNo.IsYes And Not IsNothing(objDenom) Then
+            If objBOCtrl.IsDenomReq = TTBusnOptions.TTYesNo.Yes And Not IsNothing(objDenom) Then
                 If objBOCtrl.GetXML <> "" Then
                     dsDenomGrpd = New DataSet()
                     dsDenomGrpd.Tables.Add("Table")

@@ -10,7 +10,6 @@ Public Class TTBusnOptions
     Public Enum TTYesNo
         No = 0
         Yes = 1
-        IsYes = 1
     End Enum
 
     Protected HdnXML As HtmlInputHidden
